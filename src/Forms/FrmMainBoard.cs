@@ -508,9 +508,6 @@ namespace Project3.Forms
                 // Net is Sales minus Expense; Discount and deleted-bill totals are printed but not
                 // subtracted. With Sales 500.00 and Expense 120.00, 380.00 is printed.
                 e.Graphics.DrawString("                                        " + string.Format("{0:N2}", Sales - Expense) + "                                   ", new Font("Arial", 8, FontStyle.Bold), Brushes.Black, new Point(0, y));
-                // The page Graphics is disposed here, after the last DrawString. Anything drawn
-                // after this point would fail.
-                e.Graphics.Dispose();
 
                 // Each part is padded to two digits, so 1 day, 3 hours and 7 minutes is stored as
                 // "01:03:07".
