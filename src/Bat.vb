@@ -1,5 +1,11 @@
 Namespace Project3
 ''' <summary>
+''' SX is one bat frame's width in texture units.
+''' </summary>
+Friend NotInheritable Class SPRBAT
+    Public Const SX As Single = 26.0F / 113.0F
+End Class
+''' <summary>
 ''' Wakes, descends to the player's level, then flies straight left or right.
 ''' </summary>
 Public Class BoxBat

@@ -13,16 +13,7 @@ Partial Public Class Form1
     ' Exit door rectangle
     ' Menu selection
 
-    Private Const MAPWIDTH As Integer = 800
     Private Const MAPHEIGHT As Integer = 600
-    ''' <summary>
-    ''' Used below as the on-screen glyph cell size in pixels.
-    ''' </summary>
-    Private Const FRAMEDIVCONST As Single = 32.0F
-    ''' <summary>
-    ''' Used below as the x position of the first glyph cell.
-    ''' </summary>
-    Private Const REALFRAMEDIVCONST As Single = 64.0F
     Private Const NUMLEVELSEX As Integer = 81
 
     '========================================

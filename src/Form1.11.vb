@@ -70,9 +70,6 @@ Partial Public Class Form1
 
         vxbf.Unlock()
     End Sub
-    Private Property D9 As Microsoft.DirectX.Direct3D.Device
-    Private Const FRAMEDIVCONST As Single = 32.0F, REALFRAMEDIVCONST As Single = 64.0F
-    Private Const HIGHINVULN As Integer = 75, NUMLEVELSEX As Integer = 81, EQUIPMAXTIMER As Integer = 500
     ''' <summary>
     ''' Needs at least 204 pretransformed vertices: 6 for the backdrop, 72 for each volume row and
     ''' 54 for the controls row. The three rows start at half the form height and are 32 pixels

@@ -7,11 +7,7 @@ Partial Public Class Form1
 
     'You may look in the constructor to find out more detail on the next variable
 
-    Private Const PiHalf As Single = Math.PI / 2    '90 degrees {Ground level}
-    Private Const PiThird As Single = Math.PI / 3   '60 degrees {Orientation Angle}
-    Private Const PiFourth As Single = Math.PI / 4  '45 degrees {Solar angle}
 
-    Private Property D9 As Device  'A shortcut because I am lazy
 
     'For the sake of team work I place my Enemy object descriptions in a separate file to avoid conflicts relating to that part of GameBase I define.
 

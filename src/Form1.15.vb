@@ -6,18 +6,6 @@ Imports Microsoft.DirectX.Direct3D
 Namespace Project3
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
-    ''' <summary>
-    ''' The intro banner starts its slide from this x position.
-    ''' </summary>
-    Const MAPWIDTH As Integer = 800
-    ''' <summary>
-    ''' Side length in pixels of each level box.
-    ''' </summary>
-    Const FRAMEDIVCONST As Single = 32.0
-    ''' <summary>
-    ''' 8 boxes per grid row times 6 vertices per box.
-    ''' </summary>
-    Const CHARACTERCOUNT As Integer = 6 * 8
     '//'PROCEDURE TO SET UP THE VERTEX BUFFER IMAGE FOR THE CUSTOM SCRIPT TEXT
     Private Sub SetupFonts(ByVal vs() As CustomVertex.TransformedColoredTextured, _
         ByVal vxbf As VertexBuffer, ByVal D9 As Device)

@@ -11,7 +11,6 @@ Namespace Project3
 Partial Public Class Form1
     Inherits Form
     'Device for the windows
-    Private Property D9 As Device
 
     'Vertex Buffer for 2D Text render
 
@@ -21,19 +20,6 @@ Partial Public Class Form1
 
     'Selection variable
 
-    ''' <summary>
-    ''' Icon size and row spacing in pixels, and also the arrow width.
-    ''' </summary>
-    Const FRAMEDIVCONST As Single = 32
-    ''' <summary>
-    ''' Used as a texture U coordinate: 0.25 is the edge between the bullet strip and the first
-    ''' weapon strip.
-    ''' </summary>
-    Const LOWGRAVITY As Single = 0.25
-    ''' <summary>
-    ''' Vertices per icon column, 10 icons × 6. It is the slot stride between the three columns.
-    ''' </summary>
-    Const GROUNDVTXCOUNT As Integer = 60
     ''' <summary>
     ''' Fills 8 text rows of up to 48 glyphs each, up to 2304 vertices, so the buffer must hold at
     ''' least that many.

@@ -5,10 +5,7 @@ Imports Microsoft.DirectX.Direct3D
 Namespace Project3
 Partial Public Class Form1 : Inherits System.Windows.Forms.Form
 
-    Const MAPWIDTH As Integer = 800, FIELDVERTEXCOUNT As Integer = 216, FREQUENCYDIVIDER As Integer = 128
-    Const CHARACTERCOUNT As Integer = 48, EQUIPMAXTIMER As Integer = 500
 
-    Private Property D9 As Device
 
 
     ''' <summary>

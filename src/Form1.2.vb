@@ -7,9 +7,7 @@ Partial Public Class Form1
 
     Inherits System.Windows.Forms.Form
 
-    Private Property D9 As Device 'represents the DirectX9 objects on the PC's hardware
 
-    Const REALFRAMEDIVCONST As Single = 64.0
 
     ''''''''''''''''''''''
     'here is a module level variable whose value will persist between rowisions
@@ -25,13 +23,6 @@ Partial Public Class Form1
     '2D array of persistent stuff
     '//////////////////////////////////////////////////////////////////
 
-    Const MAPWIDTH As Integer = 800
-    Const FIELDVERTEXCOUNT As Integer = 216
-    Const GRAVITY As Single = 0.38F
-    Const GROUNDVTXCOUNT As Integer = 60
-    Const EYEBEAMVTXCOUNT As Integer = 156
-    Const HIGHINVULN As Integer = 75
-    Const CHARACTERCOUNT As Integer = 48
 
     Private Sub FormD_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The whole frame loop runs inside this Load handler, so it does not return until Running

@@ -13,7 +13,6 @@ Partial Public Class Form1
 
     Inherits System.Windows.Forms.Form
 
-    Private Const CHARACTERCOUNT As Integer = 48
 
     'controls
     'End controls

@@ -38,7 +38,6 @@ Partial Public Class Form1
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 
 
-    Const SPLASHCAPTION As String = "Platform Tour v1.0.4 (c) 2006-2014 Melvonex - http://www.melvonex.example"
 
     ''' <summary>
     ''' Shows the closing text one line at a time, every 150 calls. The counter is never reset here,

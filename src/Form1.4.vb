@@ -41,18 +41,6 @@ Partial Public Class Form1
     'Dependence on public variables for file saving actions
 
     'Used for tabulation
-    Const MAPWIDTH As Integer = 800
-    ''' <summary>
-    ''' Negative velocities point upward. The others derive from -8.38: times 1.42 is -11.8996
-    ''' (double jump), times 0.625 is -5.2375 (low jump), times 0.75 is -6.285 (underwater), and
-    ''' -6.285 times 0.625 is about -3.9281 (low underwater jump).
-    ''' </summary>
-    Const SBARINITIALVELOCITY As Single = -8.38
-    Const DOUBLEJUMPVELOCITY As Single = -11.8996
-    Const LOWJUMPVELOCITY As Single = -5.2375
-    Const LOWGRAVITY As Single = 0.25
-    Const SUBINITIALVELOCITY As Single = -6.285
-    Const SUBLOWJUMPVELOCITY As Single = -3.9281251
 
     'Control sets configurable through control menu
 
@@ -62,7 +50,6 @@ Partial Public Class Form1
 
     'Equip indicator timer.
 
-    Const SPLASHCAPTION = "Platform Tour v1.0.4 (c) 2006-2014 Melvonex - http://www.melvonex.example"
 
     'FORM KEY DOWN
     'This function captures keyboard inputs made by the player

@@ -8,6 +8,7 @@ Imports System.Drawing.Imaging
 Namespace Project3
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
+    Private c As Boolean
 
     Sub Movement()
         'Below area is the Simplified Movement, Used when static.

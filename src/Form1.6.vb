@@ -8,8 +8,6 @@ Namespace Project3
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Const GROUNDVTXCOUNT As Integer = 60
-    Const CHARACTERCOUNT As Integer = 48
 
 
 

@@ -3,9 +3,6 @@ Imports Microsoft.DirectX.Direct3D
 Namespace Project3
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
-    Private Property D9 As Device
-    Private Const PiHalf As Single = Math.PI / 2.0
-    Private Const FRAMEDIVCONST As Single = 32.0!
     ''' <summary>
     ''' Lists are checked in a fixed order and the first overlap wins, so one call pushes the player
     ''' out of at most one object. The push moves Source so its left edge meets the object's right

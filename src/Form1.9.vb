@@ -15,7 +15,7 @@ Partial Public Class Form1
     ''' is fixed per kind of part. The slot order produced here is what any index or draw range over
     ''' this buffer must assume.
     ''' </summary>
-    Private Sub SetDynamicBufferData(ByVal vxbf As VertexBuffer, ByVal D9 As Device)
+    Private Sub SetDynamicBufferData(ByVal vxbf As VertexBuffer, ByVal D9 As Direct3D.Device)
         ' Lock with offset 0 and no flags returns the whole buffer as one array. Everything from
         ' here to the Unlock at the end writes into that array, so no step in between may return
         ' early.
@@ -35,7 +35,7 @@ Partial Public Class Form1
         ' Each wall gets a fixed block of 30 vertices, or ten triangles. The front face is at z =
         ' incz, followed by the faces along the Top edge, the Left edge, the Right edge and the
         ' Bottom edge, each reaching back to z = 100. No face is emitted at z = 100.
-        For Each MobileWall In Mobilewalls
+        For Each MobileWall In Q.Mobilewalls
             ' The buffer is drawn as a triangle list, so every three consecutive slots make one
             ' triangle. Inserting, removing or reordering one vertex changes every triangle after
             ' it. The order inside each triple sets the winding, which decides which side Direct3D
@@ -120,7 +120,7 @@ Partial Public Class Form1
         Dim zoff As Single
         ' Each conveyor also takes 30 slots, laid out face by face in the same order as a wall.
         ' Its depth runs from z = -80 to +120, and no face is emitted at z = +120.
-        For Each Datablk In Conveyors
+        For Each Datablk In Q.Conveyors
             ' The texture shift grows with Tick and is divided by the belt width, so zoff is
             ' measured in texture repeats. Example: an Fmd result of 20 with Width 40 gives zoff =
             ' -0.5, so u runs from -0.5 to 0.5 instead of 0 to 1. A zero-width conveyor divides by
@@ -206,7 +206,7 @@ Partial Public Class Form1
 
         ' Each RTD takes 96 slots: 30 for the switch box, 30 for the gate box, and 36 for the pipe
         ' that links them.
-        For Each OpSw In RTDs
+        For Each OpSw In Q.RTDs
             ' The switch box spans z = -8 to +8 and uses the left half of the texture (u 0 to
             ' 0.5). Its faces follow the same order as a wall's.
             Vertices(i) = New CustomVertex.PositionNormalTextured _
@@ -481,7 +481,7 @@ Partial Public Class Form1
         ' Pneumos use exactly the same 96-slot layout as RTDs. Any change to one loop has to be
         ' made to the other, or the two kinds render differently and the buffer sizing per entry
         ' no longer holds.
-        For Each OpSw In Pneumos
+        For Each OpSw In Q.Pneumos
             Vertices(i) = New CustomVertex.PositionNormalTextured _
              (OpSw.Switch.Left, OpSw.Switch.Top, -8, 0, 0, 0, 0.0, 0.0)
             Vertices(i + 1) = New CustomVertex.PositionNormalTextured _

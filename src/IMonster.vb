@@ -18,4 +18,16 @@ Namespace Project3
         Function IntersectsWith(ByVal R As RectangleF) As Boolean
         Function Dead() As Boolean
     End Interface
+    ''' <summary>
+    ''' A monster's ID is its texture's index in Form1's Bitmech.
+    ''' </summary>
+    Public Enum MonsterType
+        Jeefly = 18
+        Pelogic = 25
+        Arroglestop = 48
+    End Enum
+    Public Enum ShipIDS
+        GrimLeaper = 4
+        Squirm = 11
+    End Enum
 End Namespace
