@@ -113,6 +113,9 @@ Partial Public Class Form1
 
         Dim H As Integer = BR.ReadInt32
         ReDim Player.Shots(H)
+        For Counter = 0 To H
+            Player.Shots(Counter) = New SelfBullet(0, 0, 0, 0, 0, 0, 0)
+        Next
         Player.ShotTime = BR.ReadInt32
         Player.ShotSpeed = BR.ReadSingle
 
