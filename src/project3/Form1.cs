@@ -279,7 +279,7 @@ namespace project3
                         // These values are compared against the running count of processed
                         // polygons to decide when the subdivision depth goes up. The depth stops
                         // rising at 5, which matches the trackBarK maximum of 6.
-                        int[] dividedParts = { 1, 2, 4, 8, 16, 32 };
+                        int[] dividedParts = { 0, 1, 3, 7, 15, 31 };
                         foreach (PointF pt in ptList_)
                         {
                             MPpts.Add(pt);
@@ -675,7 +675,7 @@ namespace project3
                 }
                 textBoxKnot.Text = knots;
             }
-            else if (i < intervalCount)
+            else if (i <= intervalCount)
             {
                 textBoxKnot.ResetText();
                 foreach (string word in list)
