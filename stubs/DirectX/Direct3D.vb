@@ -125,6 +125,8 @@ Namespace Microsoft.DirectX.Direct3D
         Private NextFrame As Double
         ''' <summary>Frames presented so far.</summary>
         Public FramesPresented As Integer
+        ''' <summary>The display's refresh rate in Hz, which Present waits for.</summary>
+        Public Shared RefreshRate As Double = 60
 
         Public Sub New(ByVal adapter As Integer, ByVal deviceType As DeviceType, ByVal renderWindow As Control, ByVal behaviorFlags As CreateFlags, ByVal presentationParameters As PresentParameters)
             Me.PresentationParameters = presentationParameters
@@ -141,9 +143,9 @@ Namespace Microsoft.DirectX.Direct3D
         End Sub
         Public Sub DrawPrimitives(ByVal primitiveType As PrimitiveType, ByVal startVertex As Integer, ByVal primitiveCount As Integer)
         End Sub
-        ''' <summary>Waits for the next refresh of a 60 Hz display.</summary>
+        ''' <summary>Waits for the display's next refresh.</summary>
         Public Sub Present()
-            Const FRAMEMS As Double = 1000.0 / 60.0
+            Dim FRAMEMS As Double = 1000.0 / RefreshRate
             Dim Now As Double = Clock.Elapsed.TotalMilliseconds
             If NextFrame > Now Then
                 Threading.Thread.Sleep(CInt(Math.Ceiling(NextFrame - Now)))
