@@ -358,13 +358,13 @@ namespace Project3.Forms
                     string dbPath = Path.Combine(Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location), "Project2.accdb");
 
                     string backupPath = "D:\\Project2.accdb";
-                    // File.Copy without overwrite throws if the target exists, so the old copy is
-                    // removed first.
+                    // The old copy is removed first, and the copy overwrites too: under Mono
+                    // File.Exists and File.Delete do not map this path (MONO_IOMAP), File.Copy does.
                     if (File.Exists(backupPath))
                     {
                         File.Delete(backupPath);
                     }
-                    File.Copy(dbPath, backupPath);
+                    File.Copy(dbPath, backupPath, true);
                 }
                 Application.UseWaitCursor = false;
             }
