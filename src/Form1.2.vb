@@ -137,7 +137,8 @@ Partial Public Class Form1
             InitBuffers()
             TextureMeshSetup()
 
-            Me.Show()
+            ' Mono's Windows Forms maps the window only once Load returns unless it is hidden first.
+            Me.Visible = False : Me.Show()
             Me.Focus()
             Running = True
 
