@@ -21,6 +21,7 @@ namespace Project3.Forms
             txtBackground.Name = "txtBackground";
             btnSave.Name = "btnSave";
             btnSave.Text = "Save";
+            btnSave.AutoSize = true;
             btnSave.Click += btnSave_Click;
             FlowLayoutPanel pnl = new FlowLayoutPanel { Dock = DockStyle.Fill, Padding = new Padding(10) };
             pnl.Controls.AddRange(new Control[] { new Label { Text = "Opening Cash", AutoSize = true }, txtBackground, btnSave });

@@ -18,6 +18,7 @@ namespace Project3.Forms
         {
             btnDelete.Name = "btnDelete";
             btnDelete.Text = "Delete";
+            btnDelete.AutoSize = true;
             btnDelete.Click += btnDelete_Click;
             pnlTop.Controls.Add(btnDelete);
             LoadBills();

@@ -5,6 +5,7 @@ namespace Project3.Forms
     {
         public FrmDeletedBillHistory(FrmMainBoard frm) : base(frm, "Deleted Bill History")
         {
+            pnlTop.Visible = false;
             LoadRows("Select TotalPrice, BillDate, UserName From BillDeletedHistory Order By BillDate Desc");
         }
     }

@@ -44,7 +44,7 @@ namespace Project3.Forms
             Controls.Add(pnlTop);
             Controls.Add(lblTotal);
             Font = new Font("Segoe UI", 10F);
-            ClientSize = new Size(800, 450);
+            ClientSize = new Size(760, 360);
             Text = title;
             FormClosed += (sender, e) => frmMainBoard.EnableMenuStrip = true;
         }

@@ -24,6 +24,7 @@ namespace Project3.Forms
             txtAmount.Name = "txtAmount";
             btnSave.Name = "btnSave";
             btnSave.Text = "Save";
+            btnSave.AutoSize = true;
             btnSave.Click += btnSave_Click;
             FlowLayoutPanel pnl = new FlowLayoutPanel { Dock = DockStyle.Fill, Padding = new Padding(10) };
             pnl.Controls.AddRange(new Control[] {

@@ -55,9 +55,11 @@ namespace Project3.Forms
             txtDiscount.TextChanged += (sender, e) => ShowTotal();
             btnAdd.Name = "btnAdd";
             btnAdd.Text = "Add";
+            btnAdd.AutoSize = true;
             btnAdd.Click += btnAdd_Click;
             btnSave.Name = "btnSave";
             btnSave.Text = "Save";
+            btnSave.AutoSize = true;
             btnSave.Click += btnSave_Click;
             lblTotal.Name = "lblTotal";
             lblTotal.AutoSize = true;

@@ -25,6 +25,7 @@ namespace Project3.Forms
             dtpTo.Format = DateTimePickerFormat.Short;
             btnShow.Name = "btnShow";
             btnShow.Text = "Show";
+            btnShow.AutoSize = true;
             btnShow.Click += btnShow_Click;
             pnlTop.Controls.AddRange(new Control[] {
                 new Label { Text = "From", AutoSize = true }, dtpFrom,
