@@ -56,7 +56,9 @@ namespace Project3.Forms
             try
             {
                 General.conn.Close();
-                File.Copy(from, to, true);
+                // Mono empties a file copied over itself, and the dialogs open beside the database.
+                if (Path.GetFullPath(from) != Path.GetFullPath(to))
+                    File.Copy(from, to, true);
                 MessageBox.Show(doneMsg);
             }
             catch (Exception ex)

@@ -26,7 +26,7 @@ namespace Project3.Forms
         {
             Controls.AddRange(new Control[] {
                 new Label { Name = "lblName", Text = Application.ProductName, Location = new Point(20, 20), AutoSize = true, Font = new Font("Segoe UI", 16F, FontStyle.Bold) },
-                new Label { Name = "lblVersion", Text = "Version " + Application.ProductVersion, Location = new Point(20, 65), AutoSize = true },
+                new Label { Name = "lblVersion", Text = "Version " + typeof(FrmInformation).Assembly.GetName().Version, Location = new Point(20, 65), AutoSize = true },
                 new Label { Name = "lblSupport", Text = "Support Contact 0700000000", Location = new Point(20, 100), Size = new Size(260, 30), Image = Properties.Resources.whatsapp, ImageAlign = ContentAlignment.MiddleLeft, TextAlign = ContentAlignment.MiddleRight } });
             Font = new Font("Segoe UI", 12F);
             ClientSize = new Size(360, 150);

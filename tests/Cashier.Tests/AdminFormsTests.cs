@@ -153,6 +153,9 @@ namespace Cashier.Tests
         public void BackupCopiesTheDatabaseOutAndRestoreCopiesItBack()
         {
             FrmBackupAndRestore frm = Open<FrmBackupAndRestore>("backupAndRestoreToolStripMenuItem");
+            // A backup onto the database itself (the dialog opens beside it) leaves it whole.
+            Ui.Answer(DialogResult.OK, () => frm.Backup(FreshDatabase.DbPath));
+            Assert.Equal(1L, FreshDatabase.Scalar("Select Count(*) From UsersTable Where UserName='Admin'"));
             string copy = Path.GetTempFileName();
             Assert.Equal(new[] { "The backup was saved" }, Ui.Answer(DialogResult.OK, () => frm.Backup(copy)));
             Assert.Equal(File.ReadAllBytes(FreshDatabase.DbPath), File.ReadAllBytes(copy));
@@ -166,7 +169,7 @@ namespace Cashier.Tests
         {
             FrmInformation frm = Open<FrmInformation>("informationToolStripMenuItem");
             Assert.Equal("Cashier", Ui.Find<Label>(frm, "lblName").Text);
-            Assert.Equal("Version " + Application.ProductVersion, Ui.Find<Label>(frm, "lblVersion").Text);
+            Assert.Equal("Version 1.0.0.0", Ui.Find<Label>(frm, "lblVersion").Text);
             Assert.Equal("Support Contact 0700000000", Ui.Find<Label>(frm, "lblSupport").Text);
             frm.Close();
             Assert.True(board.EnableMenuStrip);
