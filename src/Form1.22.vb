@@ -30,8 +30,6 @@ Partial Public Class Form1
         If LevelMajor >= 1 Then
             ' A level once reached opens in level select; IsLevelClear counts eight a zone.
             CompletedLev(((LevelMajor - 1) * 8) + (LevelMinor - 1)) = True
-            ' An upgrade already found is not offered again.
-            If HasUpgrade(((LevelMajor - 1) * 9) + (LevelMinor - 1)) Then Upgrade = RectangleF.Empty
         End If
         ' Each boss starts on its own arena: the level 8 files lay their floor under it.
         If LevelMinor = 8 Then

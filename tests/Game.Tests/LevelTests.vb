@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ''' <summary>Issue 4: the levels: new game, exit door, upgrades, level select, retry, bosses, static geometry.</summary>
 Public Class LevelTests
     Private Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public

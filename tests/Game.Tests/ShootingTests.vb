@@ -173,7 +173,7 @@ Public Class ShootingTests
                     Own(R, "OwnedBullets", 0, 7) : Own(R, "OwnedWeapons", 2, 17)
                     SetPlayer(R, "Shots", New Project3.SelfBullet(4) {})
                     SetPlayer(R, "ShotTime", 120) : SetPlayer(R, "LongJumpEnable", True)
-                    CType(R("CompletedLev"), Boolean())(0) = True
+                    CType(R("CompletedLev"), Boolean())(0) = True : CType(R("HasUpgrade"), Boolean())(0) = True
                     CallPrivate(R, "SaveGame", Saved)
                     For Each C As Char In "ABCDEFGHIJ"
                         IO.File.Copy(Saved, IO.Path.Combine(GameRun.FilesDir, "ZQLOAD" & C & ".pft"), True)
@@ -181,7 +181,7 @@ Public Class ShootingTests
                     SetPlayer(R, "OwnedBullets", New Boolean(9) {}) : SetPlayer(R, "OwnedWeapons", Enumerable.Range(0, 20).Select(Function(I) I = 0).ToArray())
                     SetPlayer(R, "Shots", Enumerable.Range(0, 3).Select(Function(I) New Project3.SelfBullet(0, 0, 0, 0, 0, 0, 0)).ToArray())
                     SetPlayer(R, "ShotTime", 60) : SetPlayer(R, "LongJumpEnable", False)
-                    CType(R("CompletedLev"), Boolean())(0) = False
+                    CType(R("CompletedLev"), Boolean())(0) = False : CType(R("HasUpgrade"), Boolean())(0) = False
                     Return Press(R, Keys.Down, Keys.Enter)
                 End Function,
                 Function(R) R.Mode = "LoadScreen",
