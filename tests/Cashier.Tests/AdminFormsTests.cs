@@ -14,44 +14,8 @@ namespace Cashier.Tests
     /// The users, category, item, expense, attachment, backup and information forms, each opened
     /// from the board's menu with the shipped Admin logged in.
     /// </summary>
-    public class AdminFormsTests : IClassFixture<FreshDatabase>, IDisposable
+    public class AdminFormsTests : AdminBoard
     {
-        FrmMainBoard board;
-
-        public AdminFormsTests()
-        {
-            General.Language = "en-US";
-            // Under Mono, Application.Exit (the board's Exit, tried by another test) leaves a quit
-            // that ends the next modal loop at once: spend any such quit on throwaway messages.
-            while (Ui.Answer(DialogResult.OK, () => MessageBox.Show("")).Count == 0) { }
-            board = new FrmMainBoard();
-            board.Show();
-            Form login = board.MdiChildren.Single();
-            Ui.Find<TextBox>(login, "txtUserName").Text = "Admin";
-            Ui.Find<TextBox>(login, "txtPassword").Text = "admin";
-            Ui.Find<Button>(login, "btnLogin").PerformClick();
-        }
-
-        public void Dispose()
-        {
-            board.Dispose();
-        }
-
-        T Open<T>(string menuItem) where T : Form
-        {
-            Ui.Field<ToolStripMenuItem>(board, menuItem).PerformClick();
-            Assert.False(board.EnableMenuStrip);
-            return board.MdiChildren.OfType<T>().Single();
-        }
-
-        /// <summary>Fills the named text boxes, clicks the button and returns the messages shown.</summary>
-        static string[] Click(Form frm, string button, params string[] nameValues)
-        {
-            for (int i = 0; i < nameValues.Length; i += 2)
-                Ui.Find<Control>(frm, nameValues[i]).Text = nameValues[i + 1];
-            return Ui.Answer(DialogResult.OK, () => Ui.Find<Button>(frm, button).PerformClick()).ToArray();
-        }
-
         [Fact]
         public void AddUserAddsTheUserAndAClosedCashboxButNotAnEmptyFieldOrATakenName()
         {
@@ -67,8 +31,7 @@ namespace Cashier.Tests
             Assert.Equal(new[] { "Please fill in all the fields" }, Click(frm, "btnAdd", "txtUserName", "Omar", "txtPassword", ""));
             Assert.Equal(1L, FreshDatabase.Scalar("Select Count(*) From UsersTable Where UserName In ('Sara', 'Omar')"));
             Assert.Equal(1L, FreshDatabase.Scalar("Select Count(*) From CasherTable Where UserName In ('Sara', 'Omar')"));
-            frm.Close();
-            Assert.True(board.EnableMenuStrip);
+            Close(frm);
         }
 
         [Fact]
@@ -81,7 +44,6 @@ namespace Cashier.Tests
             Assert.Equal(new[] { "The password was changed" }, Click(frm, "btnSave", "txtOldPassword", "admin"));
             Assert.Equal("secret", FreshDatabase.Scalar("Select Password From UsersTable Where UserName='Admin'"));
             Assert.Equal("admin", FreshDatabase.Scalar("Select Password From UsersTable Where UserName='Other'"));
-            FreshDatabase.Exec("Update UsersTable Set Password='admin' Where UserName='Admin'");
         }
 
         [Fact]
@@ -171,8 +133,7 @@ namespace Cashier.Tests
             Assert.Equal("Cashier", Ui.Find<Label>(frm, "lblName").Text);
             Assert.Equal("Version 1.0.0.0", Ui.Find<Label>(frm, "lblVersion").Text);
             Assert.Equal("Support Contact 0700000000", Ui.Find<Label>(frm, "lblSupport").Text);
-            frm.Close();
-            Assert.True(board.EnableMenuStrip);
+            Close(frm);
         }
     }
 }

@@ -16,41 +16,11 @@ namespace Cashier.Tests
     /// history, requests and the five statements, each opened from the board's menu with the
     /// shipped Admin logged in. Close Cashbox prints on the default printer (cups-pdf).
     /// </summary>
-    public class SalesFormsTests : IClassFixture<FreshDatabase>, IDisposable
+    public class SalesFormsTests : AdminBoard
     {
-        FrmMainBoard board;
-
         public SalesFormsTests()
         {
-            General.Language = "en-US";
-            FreshDatabase.Exec("Delete From ItemsTable; Delete From BillSoldTable; Delete From BillDeletedHistory; Delete From ExpensesTable;" +
-                " Delete From RequestAndDeliveryTable; Delete From CashierMovementsStatementsTable; Delete From AttachmentsTable;" +
-                " Insert Into ItemsTable Values ('Coffee', 'Drinks', 2.5), ('Tea', 'Drinks', 1.25)");
-            board = new FrmMainBoard();
-            board.Show();
-            Form login = board.MdiChildren.Single();
-            Ui.Find<TextBox>(login, "txtUserName").Text = "Admin";
-            Ui.Find<TextBox>(login, "txtPassword").Text = "admin";
-            Ui.Find<Button>(login, "btnLogin").PerformClick();
-        }
-
-        public void Dispose()
-        {
-            board.Dispose();
-        }
-
-        T Open<T>(string menuItem) where T : Form
-        {
-            Ui.Field<ToolStripMenuItem>(board, menuItem).PerformClick();
-            Assert.False(board.EnableMenuStrip);
-            return board.MdiChildren.OfType<T>().Single();
-        }
-
-        static string[] Click(Form frm, string button, params string[] nameValues)
-        {
-            for (int i = 0; i < nameValues.Length; i += 2)
-                Ui.Find<Control>(frm, nameValues[i]).Text = nameValues[i + 1];
-            return Ui.Answer(DialogResult.OK, () => Ui.Find<Button>(frm, button).PerformClick()).ToArray();
+            FreshDatabase.Exec("Insert Into ItemsTable Values ('Coffee', 'Drinks', 2.5), ('Tea', 'Drinks', 1.25)");
         }
 
         [Fact]
@@ -153,8 +123,7 @@ namespace Cashier.Tests
             Assert.Equal(new object[] { 7.0, today.AddMinutes(2), "Other" }, FreshDatabase.Table("Select * From BillDeletedHistory").Rows[0].ItemArray);
             Assert.Equal(new object[] { 10.0, 99.0 }, FreshDatabase.Table("Select TotalPrice From BillSoldTable Order By ID").Rows.Cast<DataRow>().Select(r => r[0]));
             Assert.Equal(1, grid.Rows.Count);
-            frm.Close();
-            Assert.True(board.EnableMenuStrip);
+            Close(frm);
         }
 
         [Fact]
@@ -164,8 +133,7 @@ namespace Cashier.Tests
                 DateTime.Today.AddDays(-40), DateTime.Now, DateTime.Today.AddDays(-1));
             FrmDeletedBillHistory frm = Open<FrmDeletedBillHistory>("DeletedBillHistorytoolStripMenuItem16");
             Assert.Equal(new object[] { 2.0, 3.0, 1.0 }, Ui.Find<DataGridView>(frm, "dgvRows").Rows.Cast<DataGridViewRow>().Select(r => r.Cells["TotalPrice"].Value));
-            frm.Close();
-            Assert.True(board.EnableMenuStrip);
+            Close(frm);
         }
 
         [Fact]
@@ -177,8 +145,7 @@ namespace Cashier.Tests
             DataRow request = FreshDatabase.Table("Select * From RequestAndDeliveryTable").Rows.Cast<DataRow>().Single();
             Assert.Equal(new object[] { "Two pizzas", 12.5, "Admin" }, new[] { request["Details"], request["Amount"], request["UserName"] });
             Assert.InRange((DateTime)request["RequestDate"], DateTime.Now.AddMinutes(-1), DateTime.Now);
-            frm.Close();
-            Assert.True(board.EnableMenuStrip);
+            Close(frm);
         }
 
         [Theory]
@@ -194,15 +161,13 @@ namespace Cashier.Tests
             FreshDatabase.Exec(insert, 10.0, last.AddHours(23));
             FreshDatabase.Exec(insert, 7.0, last.AddDays(1));
             FreshDatabase.Exec(insert, 9.0, first.AddMinutes(-1));
-            Ui.Field<ToolStripMenuItem>(board, menuItem).PerformClick();
-            Form frm = board.MdiChildren.Single();
+            Form frm = Open<Form>(menuItem);
             Ui.Find<DateTimePicker>(frm, "dtpFrom").Value = first;
             Ui.Find<DateTimePicker>(frm, "dtpTo").Value = last;
             Ui.Find<Button>(frm, "btnShow").PerformClick();
             Assert.Equal(2, Ui.Find<DataGridView>(frm, "dgvRows").Rows.Count);
             Assert.StartsWith(totalColumn + ": 15.00", Ui.Find<Label>(frm, "lblTotal").Text);
-            frm.Close();
-            Assert.True(board.EnableMenuStrip);
+            Close(frm);
         }
     }
 }

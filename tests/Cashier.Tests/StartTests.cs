@@ -41,14 +41,6 @@ namespace Cashier.Tests
             return serial;
         }
 
-        static System.Collections.Generic.List<string> Login(FrmMainBoard board, string user, string password)
-        {
-            Form login = board.MdiChildren.OfType<FrmLogin>().Single();
-            Ui.Find<TextBox>(login, "txtUserName").Text = user;
-            Ui.Find<TextBox>(login, "txtPassword").Text = password;
-            return Ui.Answer(DialogResult.OK, () => Ui.Find<Button>(login, "btnLogin").PerformClick());
-        }
-
         [Fact]
         public void FirstStartBindsTheInstallToThisBoardAndAsksForLogin()
         {
@@ -62,20 +54,22 @@ namespace Cashier.Tests
         public void AnotherMachinesSerialOpensOnlyTheLicenceFormWhichClosesTheProgram()
         {
             FreshDatabase.Exec("Update licenseTable Set license='another-board'");
-            Start();
-            Form licence = board.MdiChildren.Single();
-            Assert.IsType<FrmLicense>(licence);
-            Assert.False(board.EnableMenuStrip);
-            Assert.Equal("another-board", FreshDatabase.Scalar("Select license From licenseTable"));
-            Ui.Find<Button>(licence, "btnClose").PerformClick();
-            Assert.True(board.IsDisposed);
+            Assert.True(Ui.ProgramEnds(board =>
+            {
+                Form licence = board.MdiChildren.Single();
+                Assert.IsType<FrmLicense>(licence);
+                Assert.False(board.EnableMenuStrip);
+                Assert.Equal("another-board", FreshDatabase.Scalar("Select license From licenseTable"));
+                Ui.Find<Button>(licence, "btnClose").PerformClick();
+                Assert.True(board.IsDisposed);
+            }));
         }
 
         [Fact]
         public void LoginSetsUserRoleAndLogoutTextAndLogoutAsksAgain()
         {
             Start();
-            Assert.Empty(Login(board, "Admin", "admin"));
+            Assert.Empty(Ui.Login(board, "Admin", "admin"));
             Assert.Equal("Admin", General.UsernName);
             Assert.Equal("Logout (Admin)", board.Username);
             Assert.True(board.EnableMenuStrip);
@@ -92,7 +86,7 @@ namespace Cashier.Tests
         {
             General.Language = "ar-JO";
             Start();
-            Login(board, "Admin", "admin");
+            Ui.Login(board, "Admin", "admin");
             Assert.Equal("(Admin)تسجيل خروج", board.Username);
         }
 
@@ -103,7 +97,7 @@ namespace Cashier.Tests
         public void WrongOrEmptyLoginShowsAMessageAndStays(string user, string password)
         {
             Start();
-            Assert.Equal(new[] { "Wrong user name or password" }, Login(board, user, password));
+            Assert.Equal(new[] { "Wrong user name or password" }, Ui.Login(board, user, password));
             Assert.IsType<FrmLogin>(board.MdiChildren.Single());
             Assert.False(board.EnableMenuStrip);
             Assert.Equal("", General.UsernName);
@@ -119,7 +113,7 @@ namespace Cashier.Tests
         {
             FreshDatabase.Exec("Insert Into UsersTable (UserName, [Password], [Authorization]) Values (?, ?, ?)", "u" + role, "pw", role);
             Start();
-            Login(board, "u" + role, "pw");
+            Ui.Login(board, "u" + role, "pw");
             foreach (string item in shown.Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries))
                 Assert.True(Ui.Field<ToolStripMenuItem>(board, item).Available, item);
             foreach (string item in hidden.Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries))
@@ -130,7 +124,7 @@ namespace Cashier.Tests
         public void ArabicIsSavedAndTheProgramRestartsInIt()
         {
             Start();
-            Login(board, "Admin", "admin");
+            Ui.Login(board, "Admin", "admin");
             try
             {
                 // Application.Restart starts the entry program anew; the test host has none, so it
@@ -153,10 +147,12 @@ namespace Cashier.Tests
         [InlineData(DialogResult.Yes, true)]
         public void ExitClosesTheProgramOnlyAfterYes(DialogResult answer, bool closed)
         {
-            Start();
-            Login(board, "Admin", "admin");
-            Assert.Equal(new[] { "Exit the System ???" }, Ui.Answer(answer, () => Ui.Find<Button>(board, "btnExit").PerformClick()));
-            Assert.Equal(closed, board.IsDisposed);
+            Assert.Equal(closed, Ui.ProgramEnds(board =>
+            {
+                Ui.Login(board, "Admin", "admin");
+                Assert.Equal(new[] { "Exit the System ???" }, Ui.Answer(answer, () => Ui.Find<Button>(board, "btnExit").PerformClick()));
+                Assert.Equal(closed, board.IsDisposed);
+            }));
         }
     
         [Theory]
