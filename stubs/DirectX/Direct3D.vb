@@ -2,8 +2,6 @@
 ' calls show nothing and no texture or mesh file is read, but what the game reads back is kept (vertex
 ' buffers hold real arrays of their vertex type, render states, lights, transforms), and Present paces
 ' the loop to about 60 frames a second as a display's refresh would. Only the members the game calls.
-Imports System.Runtime.InteropServices
-Imports Microsoft.DirectX
 
 Namespace Microsoft.DirectX.Direct3D
 
@@ -110,7 +108,7 @@ Namespace Microsoft.DirectX.Direct3D
     End Class
 
     Public Structure Material
-        Public Ambient, Diffuse, Emissive, Specular As Color
+        Public Ambient, Diffuse, Emissive As Color
     End Structure
 
     Public Class Device
@@ -120,16 +118,12 @@ Namespace Microsoft.DirectX.Direct3D
         Public ReadOnly Lights As New Lights()
         Public Material As Material
         Public VertexFormat As VertexFormats
-        Public ReadOnly PresentationParameters As PresentParameters
         Private ReadOnly Clock As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
         Private NextFrame As Double
-        ''' <summary>Frames presented so far.</summary>
-        Public FramesPresented As Integer
         ''' <summary>The display's refresh rate in Hz, which Present waits for.</summary>
         Public Shared RefreshRate As Double = 60
 
         Public Sub New(ByVal adapter As Integer, ByVal deviceType As DeviceType, ByVal renderWindow As Control, ByVal behaviorFlags As CreateFlags, ByVal presentationParameters As PresentParameters)
-            Me.PresentationParameters = presentationParameters
         End Sub
         Public Sub Clear(ByVal flags As ClearFlags, ByVal color As Color, ByVal zdepth As Single, ByVal stencil As Integer)
         End Sub
@@ -153,7 +147,6 @@ Namespace Microsoft.DirectX.Direct3D
             Else
                 NextFrame = Now + FRAMEMS
             End If
-            FramesPresented += 1
         End Sub
         Public Sub Dispose() Implements IDisposable.Dispose
         End Sub

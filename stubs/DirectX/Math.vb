@@ -36,7 +36,7 @@ Namespace Microsoft.DirectX
         Public Shared Function Cross(ByVal left As Vector3, ByVal right As Vector3) As Vector3
             Return New Vector3(left.Y * right.Z - left.Z * right.Y, left.Z * right.X - left.X * right.Z, left.X * right.Y - left.Y * right.X)
         End Function
-        Public Shared Function Dot(ByVal left As Vector3, ByVal right As Vector3) As Single
+        Friend Shared Function Dot(ByVal left As Vector3, ByVal right As Vector3) As Single
             Return left.X * right.X + left.Y * right.Y + left.Z * right.Z
         End Function
         Public Function Length() As Single
@@ -46,7 +46,7 @@ Namespace Microsoft.DirectX
             Dim L As Single = Length()
             If L <> 0 Then X /= L : Y /= L : Z /= L
         End Sub
-        Public Shared Function Normalize(ByVal source As Vector3) As Vector3
+        Friend Shared Function Normalize(ByVal source As Vector3) As Vector3
             source.Normalize()
             Return source
         End Function
@@ -64,7 +64,7 @@ Namespace Microsoft.DirectX
         End Property
 
         ''' <summary>Product left * right: left's transform first, then right's.</summary>
-        Public Shared Function Multiply(ByVal left As Matrix, ByVal right As Matrix) As Matrix
+        Private Shared Function Multiply(ByVal left As Matrix, ByVal right As Matrix) As Matrix
             Dim A(,) As Single = left.ToArray(), B(,) As Single = right.ToArray()
             Dim C(3, 3) As Single
             For R As Integer = 0 To 3
@@ -149,9 +149,6 @@ Namespace Microsoft.DirectX
 
     Public Class DirectXException
         Inherits Exception
-        Public Sub New(ByVal message As String)
-            MyBase.New(message)
-        End Sub
     End Class
 
 End Namespace

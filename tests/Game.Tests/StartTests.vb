@@ -86,18 +86,18 @@ Public Class StartTests
                          Function(R)
                              Seen.Add(R("Bbx.WaveVol"))
                              Press(R, Keys.Right, Keys.Right, Keys.Left, Keys.Down, Keys.Left)
-                             Seen.Add(R("Bbx.WaveVol")) : Seen.Add(R("Bbx.MusicVol")) : Seen.Add(TestSound(R).PlayCount)
+                             Seen.Add(R("Bbx.WaveVol")) : Seen.Add(R("Bbx.MusicVol")) : Seen.Add(TestSound(R).Playing)
                              Return Press(R, Keys.Up, Keys.Enter)
                          End Function,
                          Function(R)
-                             Seen.Add(TestSound(R).PlayCount)
+                             Seen.Add(TestSound(R).Playing)
                              Return Press(R, Keys.Back)
                          End Function,
                          Function(R)
                              Seen.Add(R.Mode)
                              Return True
                          End Function)
-        Assert.Equal(New Object() {80, 81, 79, 0, 1, "Mainscrn"}, Seen)
+        Assert.Equal(New Object() {80, 81, 79, False, True, "Mainscrn"}, Seen)
     End Sub
 
     <Fact>
