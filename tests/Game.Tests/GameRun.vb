@@ -7,7 +7,7 @@
 ''' </summary>
 Friend Class GameRun
     Public ReadOnly Form As New Project3.Form1()
-    Private Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
+    Friend Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
 
     ''' <summary>
     ''' The game reads its files beside the running program (Application.StartupPath), which under
@@ -29,6 +29,11 @@ Friend Class GameRun
             Return Dir
         End Get
     End Property
+
+    ''' <summary>What the game last wrote to files\error.txt.</summary>
+    Public Shared Function ErrorTxt() As String
+        Return IO.File.ReadAllText(IO.Path.Combine(FilesDir, "error.txt"))
+    End Function
 
     ''' <summary>Runs the game until Stepper returns True (the loop then ends as on quit) or the form closes itself.</summary>
     Public Shared Function Run(ByVal Stepper As Func(Of GameRun, Boolean), Optional ByVal TimeoutMs As Integer = 60000) As GameRun
@@ -68,6 +73,11 @@ Friend Class GameRun
         Return True
     End Function
 
+    ''' <summary>Title > New, through the game intro until play starts in L0; then More.</summary>
+    Public Shared Function NewGame(ByVal ParamArray More() As Func(Of GameRun, Boolean)) As Func(Of GameRun, Boolean)()
+        Return New Func(Of GameRun, Boolean)() {AddressOf SkipToTitle, Function(G) G.Press(Keys.Enter), Function(G) G.Mode = "Regular"}.Concat(More).ToArray()
+    End Function
+
     ''' <summary>A private field of the form, or of an object under it ("Bbx.WaveVol").</summary>
     Default Public Property Item(ByVal Path As String) As Object
         Get
@@ -105,8 +115,38 @@ Friend Class GameRun
 
     ''' <summary>Presses and releases a key on the game's form.</summary>
     Public Sub Key(ByVal K As Keys)
-        Dim OnKey As MethodInfo = GetType(Control).GetMethod("OnKeyDown", Flags)
-        OnKey.Invoke(Form, New Object() {New KeyEventArgs(K)})
-        GetType(Control).GetMethod("OnKeyUp", Flags).Invoke(Form, New Object() {New KeyEventArgs(K)})
+        Hold(K, True) : Hold(K, False)
     End Sub
+
+    ''' <summary>Presses and releases each key in turn; True, so a step can end with it.</summary>
+    Public Function Press(ByVal ParamArray K() As Keys) As Boolean
+        Array.ForEach(K, AddressOf Key)
+        Return True
+    End Function
+
+    ''' <summary>Holds a key down (KeyDown only), as a player keeps it pressed, or lets it go.</summary>
+    Public Sub Hold(ByVal K As Keys, ByVal Down As Boolean)
+        GetType(Control).GetMethod(If(Down, "OnKeyDown", "OnKeyUp"), Flags).Invoke(Form, New Object() {New KeyEventArgs(K)})
+    End Sub
+
+    ''' <summary>Calls a private method of the form.</summary>
+    Public Function [Call](ByVal Name As String, ByVal ParamArray Args() As Object) As Object
+        Return Form.GetType().GetMethod(Name, Flags).Invoke(Form, Args)
+    End Function
+
+    ''' <summary>
+    ''' Sets one field of the Player structure: its boxed copy (held as ValueType, which Visual
+    ''' Basic does not copy again when passing it) is changed and written back.
+    ''' </summary>
+    Public Sub SetPlayer(ByVal Name As String, ByVal Value As Object)
+        Dim P As ValueType = CType(Item("Player"), ValueType)
+        P.GetType().GetField(Name).SetValue(P, Value)
+        Item("Player") = P
+    End Sub
+
+    Public ReadOnly Property Monsters() As ArrayList
+        Get
+            Return CType(Item("Q.Monsters"), ArrayList)
+        End Get
+    End Property
 End Class

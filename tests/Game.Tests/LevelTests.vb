@@ -1,45 +1,17 @@
 ''' <summary>Issue 4: the levels: new game, exit door, upgrades, level select, retry, bosses, static geometry.</summary>
 Public Class LevelTests
-    Private Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
-
-    ''' <summary>Holds a key down (KeyDown only), as a player keeps it pressed.</summary>
-    Private Shared Sub Hold(ByVal G As GameRun, ByVal K As Keys, ByVal Down As Boolean)
-        GetType(Control).GetMethod(If(Down, "OnKeyDown", "OnKeyUp"), Flags).Invoke(G.Form, New Object() {New KeyEventArgs(K)})
-    End Sub
-
     Private Shared Function Loc(ByVal G As GameRun) As RectangleF
         Return CType(G("Player.Loc"), RectangleF)
     End Function
-
-    ''' <summary>Sets one field of the Player structure: its boxed copy (held as ValueType, which Visual Basic does not copy again) is changed and written back.</summary>
-    Private Shared Sub SetPlayer(ByVal G As GameRun, ByVal Name As String, ByVal Value As Object)
-        Dim P As ValueType = CType(G("Player"), ValueType)
-        P.GetType().GetField(Name, Flags).SetValue(P, Value)
-        G("Player") = P
-    End Sub
 
     Private Shared Function Level(ByVal G As GameRun) As String
         Return G("LevelMajor").ToString & "-" & G("LevelMinor").ToString & " " & IO.Path.GetFileName(CStr(G("CurrentLevelFile")).Replace("\", "/"))
     End Function
 
-    Private Shared Function Monsters(ByVal G As GameRun) As ArrayList
-        Return CType(G("Q.Monsters"), ArrayList)
-    End Function
-
-    ''' <summary>Title > New, then waits through the game intro until play starts in L0.</summary>
-    Private Shared Function NewGame() As Func(Of GameRun, Boolean)()
-        Return New Func(Of GameRun, Boolean)() {AddressOf GameRun.SkipToTitle,
-            Function(G)
-                G.Key(Keys.Enter)
-                Return True
-            End Function,
-            Function(G) G.Mode = "Regular"}
-    End Function
-
     ''' <summary>Puts the player in front of the exit door, then presses Enter there.</summary>
     Private Shared Function WalkOutOfTheDoor(ByVal G As GameRun) As Boolean
         Dim Door As RectangleF = CType(G("Exitdoor"), RectangleF)
-        SetPlayer(G, "Loc", New RectangleF(Door.Left + 8, Door.Bottom - Loc(G).Height, Loc(G).Width, Loc(G).Height))
+        G.SetPlayer("Loc", New RectangleF(Door.Left + 8, Door.Bottom - Loc(G).Height, Loc(G).Width, Loc(G).Height))
         G.Key(Keys.Enter)
         Return True
     End Function
@@ -49,15 +21,11 @@ Public Class LevelTests
         Return G.Mode = "Regular" AndAlso Not CBool(G("Player.IsJumping"))
     End Function
 
-    Private Shared Function Steps(ByVal First() As Func(Of GameRun, Boolean), ByVal ParamArray More() As Func(Of GameRun, Boolean)) As Func(Of GameRun, Boolean)()
-        Return First.Concat(More).ToArray()
-    End Function
-
     <Fact>
     Public Sub NewGamePlaysTheIntroThenPlayInL0()
         Dim Seen As New List(Of String)
         Dim Start As Integer
-        GameRun.RunSteps(Steps(NewGame(), Function(G)
+        GameRun.RunSteps(GameRun.NewGame(Function(G)
                                               Start = CInt(G("Tick"))
                                               Seen.Add(Level(G))
                                               Seen.Add(Loc(G).Bottom.ToString & " " & CBool(G("Player.IsJumping")).ToString)
@@ -75,7 +43,7 @@ Public Class LevelTests
     Public Sub TheExitDoorCountsTheCoinsAndStartsTheNextLevelAfterItsIntro()
         Dim Seen As New List(Of String)
         Dim Modes As New List(Of String)
-        GameRun.RunSteps(Steps(NewGame(), AddressOf WalkOutOfTheDoor,
+        GameRun.RunSteps(GameRun.NewGame(AddressOf WalkOutOfTheDoor,
                                Function(G)
                                    Modes.Add(G.Mode)
                                    Return True
@@ -83,7 +51,7 @@ Public Class LevelTests
                                AddressOf NextPlay,
                                Function(G)
                                    Seen.Add(Level(G))
-                                   SetPlayer(G, "Coincount", 3)
+                                   G.SetPlayer("Coincount", 3)
                                    Return True
                                End Function,
                                AddressOf WalkOutOfTheDoor, AddressOf NextPlay,
@@ -99,14 +67,14 @@ Public Class LevelTests
     <Fact>
     Public Sub WalkingIntoTheUpgradeBoxOwnsItAndShowsItsMessage()
         Dim Seen As New List(Of String)
-        GameRun.RunSteps(Steps(NewGame(), AddressOf WalkOutOfTheDoor, AddressOf NextPlay,
+        GameRun.RunSteps(GameRun.NewGame(AddressOf WalkOutOfTheDoor, AddressOf NextPlay,
                                Function(G)
                                    Seen.Add(CType(G("Player.OwnedWeapons"), Boolean())(1).ToString)
-                                   Hold(G, Keys.Right, True)
+                                   G.Hold(Keys.Right, True)
                                    Return CType(G("Upgrade"), RectangleF).Width = 0
                                End Function,
                                Function(G)
-                                   Hold(G, Keys.Right, False)
+                                   G.Hold(Keys.Right, False)
                                    Seen.Add(CType(G("Player.OwnedWeapons"), Boolean())(1).ToString & " " & CType(G("HasUpgrade"), Boolean())(0).ToString)
                                    Seen.Add(CType(G("CusText"), String())(2) & " " & CBool(G("DisplayActive")).ToString)
                                    Return True
@@ -119,7 +87,7 @@ Public Class LevelTests
     <Fact>
     Public Sub LevelSelectPlaysAClearedLevelAndIgnoresOneNotCleared()
         Dim Seen As New List(Of String)
-        GameRun.RunSteps(Steps(NewGame(), AddressOf WalkOutOfTheDoor, AddressOf NextPlay,
+        GameRun.RunSteps(GameRun.NewGame(AddressOf WalkOutOfTheDoor, AddressOf NextPlay,
                                Function(G)
                                    ' Pause > go to level: the grid opens on 1-1, the level being played.
                                    G.Key(Keys.Back) : G.Key(Keys.Down) : G.Key(Keys.Down) : G.Key(Keys.Enter)
@@ -142,19 +110,19 @@ Public Class LevelTests
     <Fact>
     Public Sub DyingThenEnterRetriesWithFullHealthAndEscapeQuits()
         Dim Seen As New List(Of String)
-        Dim Run As GameRun = GameRun.RunSteps(Steps(NewGame(), AddressOf WalkOutOfTheDoor, AddressOf NextPlay,
+        Dim Run As GameRun = GameRun.RunSteps(GameRun.NewGame(AddressOf WalkOutOfTheDoor, AddressOf NextPlay,
                                Function(G)
                                    ' Run off the right end of the floor and fall below the map.
-                                   Hold(G, Keys.Right, True) : Hold(G, Keys.ShiftKey, True)
+                                   G.Hold(Keys.Right, True) : G.Hold(Keys.ShiftKey, True)
                                    Return G.Mode = "YouDied"
                                End Function,
                                Function(G)
-                                   Hold(G, Keys.Right, False) : Hold(G, Keys.ShiftKey, False)
+                                   G.Hold(Keys.Right, False) : G.Hold(Keys.ShiftKey, False)
                                    Seen.Add(G("Player.HP").ToString)
                                    G.Key(Keys.Enter)
                                    Seen.Add(G.Mode & " " & G("Player.HP").ToString & " " & Level(G) & " " & Loc(G).Left.ToString)
                                    ' No HP left dies the same way; Escape then quits.
-                                   SetPlayer(G, "HP", 0)
+                                   G.SetPlayer("HP", 0)
                                    Return True
                                End Function,
                                Function(G)
@@ -180,10 +148,10 @@ Public Class LevelTests
     <Fact>
     Public Sub TheBossLevelHasItsBossWhoseDeathPlaysTheCutsceneThenTheNextZone()
         Dim Seen As New List(Of String)
-        GameRun.RunSteps(Steps(NewGame(), AddressOf WalkOutOfTheDoor, AddressOf NextPlay, GoToLevel(1, 8), AddressOf NextPlay,
+        GameRun.RunSteps(GameRun.NewGame(AddressOf WalkOutOfTheDoor, AddressOf NextPlay, GoToLevel(1, 8), AddressOf NextPlay,
                                Function(G)
                                    Seen.Add(Level(G))
-                                   Dim Boss As Object = Monsters(G).ToArray().First(Function(M) TypeOf M Is Project3.BossOne)
+                                   Dim Boss As Object = G.Monsters.ToArray().First(Function(M) TypeOf M Is Project3.BossOne)
                                    Boss.GetType().GetField("HP").SetValue(Boss, 0)
                                    Return True
                                End Function,
@@ -210,18 +178,18 @@ Public Class LevelTests
         Dim Seen As New List(Of String)
         Dim Kill As Func(Of GameRun, Boolean) =
             Function(G)
-                For Each M As Object In Monsters(G)
+                For Each M As Object In G.Monsters
                     Dim Name As String = M.GetType().Name
                     If Name.StartsWith("Phase") AndAlso Not Seen.Contains(Name) Then
                         Seen.Add(Name)
-                        Dim HP As FieldInfo = M.GetType().GetField("HP", Flags Or BindingFlags.IgnoreCase)
+                        Dim HP As FieldInfo = M.GetType().GetField("HP", GameRun.Flags Or BindingFlags.IgnoreCase)
                         HP.SetValue(M, 0)
                         Return True
                     End If
                 Next
                 Return False
             End Function
-        GameRun.RunSteps(Steps(NewGame(), AddressOf WalkOutOfTheDoor, AddressOf NextPlay, GoToLevel(8, 8), AddressOf NextPlay,
+        GameRun.RunSteps(GameRun.NewGame(AddressOf WalkOutOfTheDoor, AddressOf NextPlay, GoToLevel(8, 8), AddressOf NextPlay,
                                Kill, Kill, Kill,
                                Function(G) G.Mode = "EndCredits"))
         Assert.Equal(New String() {"PhaseOne", "PhaseTwo", "PhaseThree"}, Seen)
@@ -232,10 +200,10 @@ Public Class LevelTests
         Dim Platform As RectangleF = RectangleF.FromLTRB(1200, 300, 1300, 316)
         Dim Walls() As RectangleF = {RectangleF.FromLTRB(0, 480, 900, 544), RectangleF.FromLTRB(1500, 400, 1564, 480)}
         Dim Area1 As Array = Nothing
-        GameRun.RunSteps(Steps(NewGame(), Function(G)
+        GameRun.RunSteps(GameRun.NewGame(Function(G)
                                               G("Q.Platforms") = New ArrayList(New Object() {Platform})
                                               G("Q.Walls") = New ArrayList(Walls)
-                                              G.Form.GetType().GetMethod("NewLevelInit", Flags).Invoke(G.Form, Nothing)
+                                              G.Call("NewLevelInit")
                                               Area1 = CType(G("VxB"), Microsoft.DirectX.Direct3D.VertexBuffer())(1).Lock(0, Microsoft.DirectX.Direct3D.LockFlags.None)
                                               Return True
                                           End Function))

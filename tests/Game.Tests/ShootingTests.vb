@@ -1,26 +1,5 @@
 ''' <summary>Issue 5: shooting (NewShot), weapons and bullets, weapon select, save and load.</summary>
 Public Class ShootingTests
-    Private Const Flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
-
-    Private Shared Function Press(ByVal G As GameRun, ByVal ParamArray K() As Keys) As Boolean
-        Array.ForEach(K, AddressOf G.Key)
-        Return True
-    End Function
-
-    Private Shared Function CallPrivate(ByVal G As GameRun, ByVal Name As String, ByVal ParamArray Args() As Object) As Object
-        Return G.Form.GetType().GetMethod(Name, Flags).Invoke(G.Form, Args)
-    End Function
-
-    ''' <summary>
-    ''' Player is a structure: the field is set on a boxed copy, which is put back. The box is held
-    ''' as a ValueType, since Visual Basic copies a boxed structure held as an Object when passing it.
-    ''' </summary>
-    Private Shared Sub SetPlayer(ByVal G As GameRun, ByVal Name As String, ByVal Value As Object)
-        Dim P As ValueType = CType(G("Player"), ValueType)
-        P.GetType().GetField(Name).SetValue(P, Value)
-        G("Player") = P
-    End Sub
-
     Private Shared Sub Own(ByVal G As GameRun, ByVal List As String, ByVal ParamArray Idx() As Integer)
         For Each I As Integer In Idx
             CType(G("Player." & List), Boolean())(I) = True
@@ -36,10 +15,6 @@ Public Class ShootingTests
         Return String.Join(",", Shots(G).Where(Function(S) S.Flying).Select(Function(S) S.GetType().Name))
     End Function
 
-    Private Shared Function Monsters(ByVal G As GameRun) As ArrayList
-        Return CType(G("Q.Monsters"), ArrayList)
-    End Function
-
     Private Shared Function Equipped(ByVal G As GameRun) As String
         Return G("Player.WeaponType").ToString() & "/" & G("Player.BulletType").ToString()
     End Function
@@ -50,19 +25,15 @@ Public Class ShootingTests
     ''' game's LoadLevel and NewLevelInit, so each test stands on known ground, facing right.
     ''' </summary>
     Private Shared Function InPlay(ByVal ParamArray Rest() As Func(Of GameRun, Boolean)) As Func(Of GameRun, Boolean)()
-        Dim Steps As Func(Of GameRun, Boolean)() = {AddressOf GameRun.SkipToTitle, Function(R) Press(R, Keys.Enter), Function(R) R.Mode = "Regular",
+        Dim Steps As Func(Of GameRun, Boolean)() = GameRun.NewGame(
             Function(R)
-                CallPrivate(R, "LoadLevel", IO.Path.Combine(GameRun.FilesDir, "cellar.dat"))
-                CallPrivate(R, "NewLevelInit")
-                SetPlayer(R, "Direc", 1)
-                SetPlayer(R, "HP", 100)
+                R.Call("LoadLevel", IO.Path.Combine(GameRun.FilesDir, "cellar.dat"))
+                R.Call("NewLevelInit")
+                R.SetPlayer("Direc", 1)
+                R.SetPlayer("HP", 100)
                 Return True
-            End Function}
+            End Function)
         Return Steps.Concat(Rest).ToArray()
-    End Function
-
-    Private Shared Function ErrorTxt() As String
-        Return IO.File.ReadAllText(IO.Path.Combine(GameRun.FilesDir, "error.txt"))
     End Function
 
     <Fact>
@@ -73,29 +44,29 @@ Public Class ShootingTests
         GameRun.RunSteps(InPlay(
             Function(R)
                 Own(R, "OwnedBullets", 0, 4) : Own(R, "OwnedWeapons", 2)
-                SetPlayer(R, "WeaponType", Project3.ShotPattern.SpreadShot)
-                Monsters(R).Add(Detector)
-                Press(R, Keys.F)
+                R.SetPlayer("WeaponType", Project3.ShotPattern.SpreadShot)
+                R.Monsters.Add(Detector)
+                R.Press(Keys.F)
                 Seen.Add(Flying(R))
                 T0 = CInt(R("Tick"))
                 Return True
             End Function,
             Function(R) CInt(R("Tick")) > T0 + 30,
             Function(R)
-                Seen.Add(Monsters(R).Contains(Detector))
+                Seen.Add(R.Monsters.Contains(Detector))
                 Return True
             End Function,
             Function(R) Flying(R) = "",
             Function(R)
-                SetPlayer(R, "WeaponType", Project3.ShotPattern.SingleShot)
-                SetPlayer(R, "BulletType", Project3.ShotTypes.Screwer)
-                Press(R, Keys.F)
+                R.SetPlayer("WeaponType", Project3.ShotPattern.SingleShot)
+                R.SetPlayer("BulletType", Project3.ShotTypes.Screwer)
+                R.Press(Keys.F)
                 Seen.Add(Flying(R))
                 Return True
             End Function,
-            Function(R) Not Monsters(R).Contains(Detector),
+            Function(R) Not R.Monsters.Contains(Detector),
             Function(R)
-                Seen.Add(Flying(R)) : Seen.Add(Monsters(R).OfType(Of Project3.SelfBullet)().Count())
+                Seen.Add(Flying(R)) : Seen.Add(R.Monsters.OfType(Of Project3.SelfBullet)().Count())
                 Return True
             End Function))
         Assert.Equal(New Object() {"SelfBullet,SelfBullet,SelfBullet", True, "SelfScrewer", "", 0}, Seen)
@@ -126,12 +97,12 @@ Public Class ShootingTests
             Function(R)
                 Own(R, "OwnedBullets", 0, 1) : Own(R, "OwnedWeapons", 2)
                 ' Pause > change equip; bullet column down to the aquabullet, weapon column down twice.
-                Press(R, Keys.Back, Keys.Enter, Keys.Down, Keys.Right, Keys.Down, Keys.Down)
+                R.Press(Keys.Back, Keys.Enter, Keys.Down, Keys.Right, Keys.Down, Keys.Down)
                 Seen.Add(R.Mode)
-                Press(R, Keys.Enter, Keys.F)
+                R.Press(Keys.Enter, Keys.F)
                 Seen.Add(R.Mode) : Seen.Add(Equipped(R)) : Seen.Add(Flying(R))
                 ' Napalm and the parabolic shot are not owned.
-                Press(R, Keys.Back, Keys.Enter, Keys.Down, Keys.Right, Keys.Down, Keys.Enter)
+                R.Press(Keys.Back, Keys.Enter, Keys.Down, Keys.Right, Keys.Down, Keys.Enter)
                 Seen.Add(Equipped(R))
                 Return True
             End Function))
@@ -147,11 +118,11 @@ Public Class ShootingTests
             GameRun.RunSteps(InPlay(
                 Function(R)
                     R("LevelMajor") = 1
-                    Press(R, Keys.Back, Keys.Down, Keys.Down, Keys.Down, Keys.Enter)
+                    R.Press(Keys.Back, Keys.Down, Keys.Down, Keys.Down, Keys.Enter)
                     Seen.Add(R.Mode)
-                    Press(R, Keys.Back)
+                    R.Press(Keys.Back)
                     Seen.Add(R.Mode)
-                    Press(R, Keys.Back, Keys.Down, Keys.Down, Keys.Down, Keys.Enter, Keys.Z, Keys.Q, Keys.S, Keys.A, Keys.V, Keys.E, Keys.Enter)
+                    R.Press(Keys.Back, Keys.Down, Keys.Down, Keys.Down, Keys.Enter, Keys.Z, Keys.Q, Keys.S, Keys.A, Keys.V, Keys.E, Keys.Enter)
                     Seen.Add(R.Mode)
                     Return True
                 End Function))
@@ -171,18 +142,18 @@ Public Class ShootingTests
                 Function(R)
                     ' A game with more owned, saved by the game, then a fresh start as the program begins it.
                     Own(R, "OwnedBullets", 0, 7) : Own(R, "OwnedWeapons", 2, 17)
-                    SetPlayer(R, "Shots", New Project3.SelfBullet(4) {})
-                    SetPlayer(R, "ShotTime", 120) : SetPlayer(R, "LongJumpEnable", True)
+                    R.SetPlayer("Shots", New Project3.SelfBullet(4) {})
+                    R.SetPlayer("ShotTime", 120) : R.SetPlayer("LongJumpEnable", True)
                     CType(R("CompletedLev"), Boolean())(0) = True : CType(R("HasUpgrade"), Boolean())(0) = True
-                    CallPrivate(R, "SaveGame", Saved)
+                    R.Call("SaveGame", Saved)
                     For Each C As Char In "ABCDEFGHIJ"
                         IO.File.Copy(Saved, IO.Path.Combine(GameRun.FilesDir, "ZQLOAD" & C & ".pft"), True)
                     Next
-                    SetPlayer(R, "OwnedBullets", New Boolean(9) {}) : SetPlayer(R, "OwnedWeapons", Enumerable.Range(0, 20).Select(Function(I) I = 0).ToArray())
-                    SetPlayer(R, "Shots", Enumerable.Range(0, 3).Select(Function(I) New Project3.SelfBullet(0, 0, 0, 0, 0, 0, 0)).ToArray())
-                    SetPlayer(R, "ShotTime", 60) : SetPlayer(R, "LongJumpEnable", False)
+                    R.SetPlayer("OwnedBullets", New Boolean(9) {}) : R.SetPlayer("OwnedWeapons", Enumerable.Range(0, 20).Select(Function(I) I = 0).ToArray())
+                    R.SetPlayer("Shots", Enumerable.Range(0, 3).Select(Function(I) New Project3.SelfBullet(0, 0, 0, 0, 0, 0, 0)).ToArray())
+                    R.SetPlayer("ShotTime", 60) : R.SetPlayer("LongJumpEnable", False)
                     CType(R("CompletedLev"), Boolean())(0) = False : CType(R("HasUpgrade"), Boolean())(0) = False
-                    Return Press(R, Keys.Down, Keys.Enter)
+                    Return R.Press(Keys.Down, Keys.Enter)
                 End Function,
                 Function(R) R.Mode = "LoadScreen",
                 Function(R)
@@ -195,23 +166,23 @@ Public Class ShootingTests
                     Do Until CInt(R("Selexion")) = Target
                         R.Key(If(CInt(R("Selexion")) < Target, Keys.Down, Keys.Up))
                     Loop
-                    Press(R, Keys.Enter)
+                    R.Press(Keys.Enter)
                     Seen.Add(R.Mode) : Seen.Add(Equipped(R))
                     Seen.Add(String.Concat(CType(R("Player.OwnedWeapons"), Boolean()).Select(Function(B) If(B, "1", "0"))))
                     Seen.Add(String.Concat(CType(R("Player.OwnedBullets"), Boolean()).Select(Function(B) If(B, "1", "0"))))
                     Seen.Add(Shots(R).Count(Function(S) S IsNot Nothing)) : Seen.Add(R("Player.ShotTime")) : Seen.Add(R("Player.LongJumpEnable"))
                     ' Level select opens on 1-1, cleared in the save.
-                    Return Press(R, Keys.Enter)
+                    Return R.Press(Keys.Enter)
                 End Function,
                 Function(R) R.Mode = "Regular",
                 Function(R)
-                    Press(R, Keys.F)
+                    R.Press(Keys.F)
                     T0 = CInt(R("Tick"))
                     Return True
                 End Function,
                 Function(R) CInt(R("Tick")) > T0 + 5,
                 Function(R)
-                    Seen.Add(Monsters(R).OfType(Of Project3.SelfBullet)().Count())
+                    Seen.Add(R.Monsters.OfType(Of Project3.SelfBullet)().Count())
                     Return True
                 End Function)
         Finally
@@ -220,7 +191,7 @@ Public Class ShootingTests
             Next
         End Try
         Assert.Equal(New Object() {1, True, "LevelTransfer", "SingleShot/ShockWave", "10100000000000000100", "1000000100", 5, 120, True, 1}, Seen)
-        Assert.DoesNotContain("Exception", ErrorTxt())
+        Assert.DoesNotContain("Exception", GameRun.ErrorTxt())
     End Sub
 
     <Fact>
@@ -237,8 +208,8 @@ Public Class ShootingTests
             Function(R)
                 Seen.Add(CType(R("CusText"), String())(4))
                 Own(R, "OwnedBullets", 0) : Own(R, "OwnedWeapons", 17)
-                SetPlayer(R, "WeaponType", Project3.ShotPattern.SixteenShot)
-                Press(R, Keys.F)
+                R.SetPlayer("WeaponType", Project3.ShotPattern.SixteenShot)
+                R.Press(Keys.F)
                 Seen.Add(Shots(R).Count(Function(S) S.Flying))
                 Return True
             End Function))
@@ -253,9 +224,9 @@ Public Class ShootingTests
         G("Ri") = New Random(1)
         G("MyMode") = Project3.DisplayMode.Regular
         G("FireKey") = Keys.F
-        SetPlayer(G, "Shots", Enumerable.Range(0, Slots).Select(Function(I) New Project3.SelfBullet(0, 0, 0, 0, 0, 0, 0)).ToArray())
-        SetPlayer(G, "OwnedBullets", Enumerable.Repeat(True, 10).ToArray())
-        SetPlayer(G, "ShotSpeed", 4.0F) : SetPlayer(G, "ShotTime", 60) : SetPlayer(G, "Direc", 1)
+        G.SetPlayer("Shots", Enumerable.Range(0, Slots).Select(Function(I) New Project3.SelfBullet(0, 0, 0, 0, 0, 0, 0)).ToArray())
+        G.SetPlayer("OwnedBullets", Enumerable.Repeat(True, 10).ToArray())
+        G.SetPlayer("ShotSpeed", 4.0F) : G.SetPlayer("ShotTime", 60) : G.SetPlayer("Direc", 1)
         Return G
     End Function
 
@@ -263,18 +234,18 @@ Public Class ShootingTests
     Public Sub EachPatternFiresAsItsTextTellsAndEachBulletIsItsOwnClass()
         Dim G As GameRun = Armed(20), Counts As New List(Of Integer), Kinds As New List(Of String)
         For P As Integer = 0 To 19
-            SetPlayer(G, "WeaponType", CType(P, Project3.ShotPattern))
-            SetPlayer(G, "Shots", Enumerable.Range(0, 20).Select(Function(I) New Project3.SelfBullet(0, 0, 0, 0, 0, 0, 0)).ToArray())
+            G.SetPlayer("WeaponType", CType(P, Project3.ShotPattern))
+            G.SetPlayer("Shots", Enumerable.Range(0, 20).Select(Function(I) New Project3.SelfBullet(0, 0, 0, 0, 0, 0, 0)).ToArray())
             G.Key(Keys.F)
             Counts.Add(Shots(G).Count(Function(S) S.Flying))
         Next
         Assert.Equal(New Integer() {1, 2, 3, 1, 1, 3, 3, 2, 2, 3, 4, 3, 3, 5, 4, 4, 5, 16, 6, 6}, Counts)
-        SetPlayer(G, "WeaponType", Project3.ShotPattern.SingleShot)
+        G.SetPlayer("WeaponType", Project3.ShotPattern.SingleShot)
         For B As Integer = 0 To 9
-            SetPlayer(G, "BulletType", CType(B, Project3.ShotTypes))
-            SetPlayer(G, "Direc", B Mod 2)
+            G.SetPlayer("BulletType", CType(B, Project3.ShotTypes))
+            G.SetPlayer("Direc", B Mod 2)
             G.Key(Keys.F)
-            Dim Last As Project3.SelfBullet = CType(Monsters(G)(Monsters(G).Count - 1), Project3.SelfBullet)
+            Dim Last As Project3.SelfBullet = CType(G.Monsters(G.Monsters.Count - 1), Project3.SelfBullet)
             Kinds.Add(Last.GetType().Name & If(Last.Veloc.X > 0, ">", "<"))
         Next
         Assert.Equal(New String() {"SelfBullet<", "SelfAquabullet>", "SelfNapalm<", "SelfRubberet>", "SelfScrewer<", "SelfForceMod>",
@@ -284,22 +255,22 @@ Public Class ShootingTests
     <Fact>
     Public Sub AVolleyTakesOnlyFreeSlotsAndSlotsLeftByALevelLoadComeFree()
         Dim G As GameRun = Armed(3)
-        SetPlayer(G, "WeaponType", Project3.ShotPattern.SpreadShot)
+        G.SetPlayer("WeaponType", Project3.ShotPattern.SpreadShot)
         Dim Busy As Project3.SelfBullet = Shots(G)(1)
-        Busy.Flying = True : Monsters(G).Add(Busy)
+        Busy.Flying = True : G.Monsters.Add(Busy)
         G.Key(Keys.F)
         Assert.Same(Busy, Shots(G)(1))
-        Assert.Equal(3, Monsters(G).Count)
+        Assert.Equal(3, G.Monsters.Count)
         Assert.Equal(3, Shots(G).Count(Function(S) S.Flying))
         ' A level load makes a new monster list: the shots still flying are gone from play.
         G("Q.Monsters") = New ArrayList()
         G.Key(Keys.F)
-        Assert.Equal(3, Monsters(G).Count)
+        Assert.Equal(3, G.Monsters.Count)
         ' Before the Shockwave bullets are owned (as on reaching the title screen) nothing fires.
         G("Q.Monsters") = New ArrayList()
         CType(G("Player.OwnedBullets"), Boolean())(0) = False
-        CallPrivate(G, "NewShot")
-        Assert.Equal(0, Monsters(G).Count)
+        G.Call("NewShot")
+        Assert.Equal(0, G.Monsters.Count)
         Assert.Equal(0, Shots(G).Count(Function(S) S.Flying))
     End Sub
 End Class

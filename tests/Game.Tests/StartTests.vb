@@ -1,13 +1,6 @@
 ''' <summary>Issue 3: the start, the title screen, options, controls and error.txt.</summary>
 Public Class StartTests
 
-    Private Shared Function Press(ByVal G As GameRun, ByVal ParamArray K() As Keys) As Boolean
-        For Each One As Keys In K
-            G.Key(One)
-        Next
-        Return True
-    End Function
-
     Private Shared Function Music(ByVal G As GameRun) As String
         Dim Bbx As Microsoft.DirectX.AudioVideoPlayback.Audio = CType(G("Bbx._Bbx"), Microsoft.DirectX.AudioVideoPlayback.Audio)
         Return IO.Path.GetFileName(Bbx.FileName.Replace("\", "/")) & If(Bbx.Playing, " playing", " stopped")
@@ -39,14 +32,14 @@ Public Class StartTests
     Public Sub TitleMenuMovesWithinItsFourRowsAndActsAfterTheTransition()
         Dim Rows As New List(Of Integer), Modes As New List(Of String)
         GameRun.RunSteps(AddressOf GameRun.SkipToTitle,
-                         Function(R) Press(R, Keys.Down, Keys.Down, Keys.Down, Keys.Down),
+                         Function(R) R.Press(Keys.Down, Keys.Down, Keys.Down, Keys.Down),
                          Function(R)
                              Rows.Add(CInt(R("Selexion")))
-                             Return Press(R, Keys.Up, Keys.Up, Keys.Up, Keys.Up)
+                             Return R.Press(Keys.Up, Keys.Up, Keys.Up, Keys.Up)
                          End Function,
                          Function(R)
                              Rows.Add(CInt(R("Selexion")))
-                             Return Press(R, Keys.Down, Keys.Down, Keys.Enter)
+                             Return R.Press(Keys.Down, Keys.Down, Keys.Enter)
                          End Function,
                          Function(R)
                              Modes.Add(R.Mode)
@@ -69,7 +62,7 @@ Public Class StartTests
                                            R.Key(Last)
                                            Return False
                                        End Function)
-        Assert.Matches("^End Execution \d+\s*$", IO.File.ReadAllText(IO.Path.Combine(GameRun.FilesDir, "error.txt")))
+        Assert.Matches("^End Execution \d+\s*$", GameRun.ErrorTxt())
         Assert.True(G.Form.IsDisposed)
     End Sub
 
@@ -81,17 +74,17 @@ Public Class StartTests
     Public Sub OptionsChangeVolumesPlayTheTestSoundAndReturn()
         Dim Seen As New List(Of Object)
         GameRun.RunSteps(AddressOf GameRun.SkipToTitle,
-                         Function(R) Press(R, Keys.Down, Keys.Down, Keys.Enter),
+                         Function(R) R.Press(Keys.Down, Keys.Down, Keys.Enter),
                          Function(R) R.Mode = "OptionsMenu",
                          Function(R)
                              Seen.Add(R("Bbx.WaveVol"))
-                             Press(R, Keys.Right, Keys.Right, Keys.Left, Keys.Down, Keys.Left)
+                             R.Press(Keys.Right, Keys.Right, Keys.Left, Keys.Down, Keys.Left)
                              Seen.Add(R("Bbx.WaveVol")) : Seen.Add(R("Bbx.MusicVol")) : Seen.Add(TestSound(R).Playing)
-                             Return Press(R, Keys.Up, Keys.Enter)
+                             Return R.Press(Keys.Up, Keys.Enter)
                          End Function,
                          Function(R)
                              Seen.Add(TestSound(R).Playing)
-                             Return Press(R, Keys.Back)
+                             Return R.Press(Keys.Back)
                          End Function,
                          Function(R)
                              Seen.Add(R.Mode)
@@ -104,18 +97,18 @@ Public Class StartTests
     Public Sub ControlsRebindSaveToCtrlsTxtAndRestoreDefaults()
         Dim File As String = IO.Path.Combine(GameRun.FilesDir, "ctrls.txt"), Kept As String = IO.File.ReadAllText(File)
         Dim ToControls() As Func(Of GameRun, Boolean) = {AddressOf GameRun.SkipToTitle,
-            Function(R) Press(R, Keys.Down, Keys.Down, Keys.Enter), Function(R) R.Mode = "OptionsMenu",
-            Function(R) Press(R, Keys.Down, Keys.Down, Keys.Enter)}
+            Function(R) R.Press(Keys.Down, Keys.Down, Keys.Enter), Function(R) R.Mode = "OptionsMenu",
+            Function(R) R.Press(Keys.Down, Keys.Down, Keys.Enter)}
         Dim Seen As New List(Of Object)
         Try
             GameRun.RunSteps(ToControls.Concat({
-                Function(R) Press(R, Keys.Down, Keys.Enter, Keys.K),
+                Function(R) R.Press(Keys.Down, Keys.Enter, Keys.K),
                 Function(R)
                     Seen.Add(R("DownKey"))
                     For I As Integer = 2 To 13
                         R.Key(Keys.Down)
                     Next
-                    Return Press(R, Keys.Enter)
+                    Return R.Press(Keys.Enter)
                 End Function,
                 Function(R)
                     Seen.Add(R.Mode)
@@ -128,7 +121,7 @@ Public Class StartTests
                     For I As Integer = 1 To 14
                         R.Key(Keys.Down)
                     Next
-                    Return Press(R, Keys.Enter, Keys.Left)
+                    Return R.Press(Keys.Enter, Keys.Left)
                 End Function}).ToArray())
             Seen.Add(IO.File.ReadAllLines(File)(1))
         Finally
@@ -143,7 +136,7 @@ Public Class StartTests
                                            If R.Mode = "OpenToMainscrn" Then R("CusText") = Nothing
                                            Return False
                                        End Function)
-        Dim Text As String = IO.File.ReadAllText(IO.Path.Combine(GameRun.FilesDir, "error.txt"))
+        Dim Text As String = GameRun.ErrorTxt()
         Assert.Contains("System.NullReferenceException", Text)
         Assert.Contains("OpToMainLoop", Text)
         Assert.Matches("End Execution \d+\s*$", Text)
