@@ -14,8 +14,6 @@ namespace System.Data.OleDb
         internal readonly SqliteConnection inner = new SqliteConnection();
         string connectionString;
 
-        public OleDbConnection() { }
-
         public OleDbConnection(string connectionString)
         {
             ConnectionString = connectionString;
@@ -42,12 +40,6 @@ namespace System.Data.OleDb
         public override void Close() { inner.Close(); }
         protected override DbTransaction BeginDbTransaction(IsolationLevel isolationLevel) { return inner.BeginTransaction(isolationLevel); }
         protected override DbCommand CreateDbCommand() { return new OleDbCommand("", this); }
-
-        protected override void Dispose(bool disposing)
-        {
-            if (disposing) inner.Dispose();
-            base.Dispose(disposing);
-        }
     }
 
     public sealed class OleDbCommand : DbCommand
@@ -56,16 +48,11 @@ namespace System.Data.OleDb
         readonly OleDbParameterCollection parameters;
         OleDbConnection connection;
 
-        public OleDbCommand() { parameters = new OleDbParameterCollection(inner.Parameters); }
-
-        public OleDbCommand(string cmdText) : this() { CommandText = cmdText; }
-
-        public OleDbCommand(string cmdText, OleDbConnection connection) : this(cmdText) { this.connection = connection; }
-
-        public new OleDbConnection Connection
+        public OleDbCommand(string cmdText, OleDbConnection connection)
         {
-            get { return connection; }
-            set { connection = value; }
+            parameters = new OleDbParameterCollection(inner.Parameters);
+            CommandText = cmdText;
+            this.connection = connection;
         }
 
         public new OleDbParameterCollection Parameters { get { return parameters; } }
@@ -98,17 +85,11 @@ namespace System.Data.OleDb
         public override void Prepare() { }
         public override void Cancel() { inner.Cancel(); }
         protected override DbParameter CreateDbParameter() { return inner.CreateParameter(); }
-
-        protected override void Dispose(bool disposing)
-        {
-            if (disposing) inner.Dispose();
-            base.Dispose(disposing);
-        }
     }
 
     /// <summary>
-    /// The parameters of one command. Names are kept but, as in OleDb, play no part: the n-th
-    /// parameter added fills the n-th ? marker.
+    /// The parameters of one command. As in OleDb, names play no part: the n-th parameter added
+    /// fills the n-th ? marker.
     /// </summary>
     public sealed class OleDbParameterCollection
     {
@@ -116,38 +97,17 @@ namespace System.Data.OleDb
 
         internal OleDbParameterCollection(SqliteParameterCollection inner) { this.inner = inner; }
 
-        public int Count { get { return inner.Count; } }
-
+        /// <summary>Date is the one type the Cashier names.</summary>
         public OleDbParameter Add(string parameterName, OleDbType oleDbType)
         {
-            SqliteParameter p = new SqliteParameter(ToDbType(oleDbType));
+            SqliteParameter p = new SqliteParameter(DbType.DateTime);
             inner.Add(p);
-            return new OleDbParameter(parameterName, p);
+            return new OleDbParameter(p);
         }
 
-        public OleDbParameter AddWithValue(string parameterName, object value)
+        public void AddWithValue(string parameterName, object value)
         {
-            SqliteParameter p = new SqliteParameter();
-            p.Value = value;
-            inner.Add(p);
-            return new OleDbParameter(parameterName, p);
-        }
-
-        public void Clear() { inner.Clear(); }
-
-        static DbType ToDbType(OleDbType type)
-        {
-            switch (type)
-            {
-                case OleDbType.Date: return DbType.DateTime;
-                case OleDbType.Integer: return DbType.Int32;
-                case OleDbType.Double: return DbType.Double;
-                case OleDbType.Currency: return DbType.Decimal;
-                case OleDbType.Boolean: return DbType.Boolean;
-                case OleDbType.Binary:
-                case OleDbType.LongVarBinary: return DbType.Binary;
-                default: return DbType.String;
-            }
+            inner.Add(new SqliteParameter { Value = value });
         }
     }
 
@@ -155,51 +115,26 @@ namespace System.Data.OleDb
     {
         readonly SqliteParameter inner;
 
-        internal OleDbParameter(string parameterName, SqliteParameter inner)
-        {
-            ParameterName = parameterName;
-            this.inner = inner;
-        }
+        internal OleDbParameter(SqliteParameter inner) { this.inner = inner; }
 
-        public string ParameterName { get; set; }
-
-        public object Value
-        {
-            get { return inner.Value; }
-            set { inner.Value = value; }
-        }
+        public object Value { set { inner.Value = value; } }
     }
 
     public enum OleDbType
     {
-        Integer = 3,
-        Double = 5,
-        Currency = 6,
         Date = 7,
-        Boolean = 11,
-        Binary = 128,
-        VarChar = 200,
-        LongVarChar = 201,
-        VarWChar = 202,
-        LongVarWChar = 203,
-        LongVarBinary = 205,
     }
 
     public sealed class OleDbDataAdapter : DbDataAdapter
     {
-        public OleDbDataAdapter() { }
-
-        public OleDbDataAdapter(OleDbCommand selectCommand) { SelectCommand = selectCommand; }
-
         public OleDbDataAdapter(string selectCommandText, OleDbConnection selectConnection)
         {
-            SelectCommand = new OleDbCommand(selectCommandText, selectConnection);
+            base.SelectCommand = new OleDbCommand(selectCommandText, selectConnection);
         }
 
         public new OleDbCommand SelectCommand
         {
             get { return (OleDbCommand)base.SelectCommand; }
-            set { base.SelectCommand = value; }
         }
     }
 }
