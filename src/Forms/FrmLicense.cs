@@ -10,11 +10,8 @@ namespace Project3.Forms
     /// </summary>
     public class FrmLicense : Form
     {
-        FrmMainBoard frm;
-
         public FrmLicense(FrmMainBoard frm)
         {
-            this.frm = frm;
             InitializeComponent();
         }
 
