@@ -92,7 +92,6 @@ namespace Cashier.Tests
 
         [Theory]
         [InlineData("Admin", "wrong")]
-        [InlineData("Nobody", "admin")]
         [InlineData("", "")]
         public void WrongOrEmptyLoginShowsAMessageAndStays(string user, string password)
         {

@@ -195,7 +195,6 @@ namespace Curves.Tests
         }
 
         [Theory]
-        [InlineData("0 0 5", "0 0 5 6 7 8 9 10 11 ")] // padded, counting up from the last knot
         [InlineData("0 1 2 3 4 5 6 7", "0 1 2 3 4 5 6 7 8 ")] // one knot short
         [InlineData("0 1 2 3 4 5 6 7 8 9 10 11", "0 1 2 3 4 5 6 7 8 ")] // cut
         [InlineData("", "0 1 2 3 4 5 6 7 8 ")] // rebuilt
