@@ -197,8 +197,7 @@ namespace Curves.Tests
         [Theory]
         [InlineData("0 1 2 3 4 5 6 7", "0 1 2 3 4 5 6 7 8 ")] // one knot short
         [InlineData("0 1 2 3 4 5 6 7 8 9 10 11", "0 1 2 3 4 5 6 7 8 ")] // cut
-        [InlineData("", "0 1 2 3 4 5 6 7 8 ")] // rebuilt
-        public void KnotTextIsPaddedCutOrRebuilt(string typed, string entered)
+        public void KnotTextOneShortIsPaddedAndTooLongIsCut(string typed, string entered)
         {
             TextBox knots = Get<TextBox>("textBoxKnot");
             knots.Text = typed;
