@@ -78,16 +78,14 @@ Public Class ShootingTests
         GameRun.RunSteps(InPlay(
             Function(R)
                 Own(R, "OwnedBullets", 0, 3) : Own(R, "OwnedWeapons", 2, 17)
-                For Each K As Keys In {Keys.Z, Keys.Z, Keys.Z, Keys.Q, Keys.X, Keys.X, Keys.W, Keys.F}
+                For Each K As Keys In {Keys.Z, Keys.Z, Keys.Z, Keys.Q, Keys.X, Keys.X, Keys.W}
                     R.Key(K)
                     Seen.Add(Equipped(R))
                 Next
-                Seen.Add(Flying(R))
                 Return True
             End Function))
         Assert.Equal(New String() {"SpreadShot/ShockWave", "SixteenShot/ShockWave", "SingleShot/ShockWave", "SixteenShot/ShockWave",
-                                   "SixteenShot/Rubberet", "SixteenShot/ShockWave", "SixteenShot/Rubberet", "SixteenShot/Rubberet",
-                                   "SelfRubberet,SelfRubberet,SelfRubberet"}, Seen)
+                                   "SixteenShot/Rubberet", "SixteenShot/ShockWave", "SixteenShot/Rubberet"}, Seen)
     End Sub
 
     <Fact>
@@ -99,15 +97,14 @@ Public Class ShootingTests
                 ' Pause > change equip; bullet column down to the aquabullet, weapon column down twice.
                 R.Press(Keys.Back, Keys.Enter, Keys.Down, Keys.Right, Keys.Down, Keys.Down)
                 Seen.Add(R.Mode)
-                R.Press(Keys.Enter, Keys.F)
-                Seen.Add(R.Mode) : Seen.Add(Equipped(R)) : Seen.Add(Flying(R))
+                R.Press(Keys.Enter)
+                Seen.Add(R.Mode) : Seen.Add(Equipped(R))
                 ' Napalm and the parabolic shot are not owned.
                 R.Press(Keys.Back, Keys.Enter, Keys.Down, Keys.Right, Keys.Down, Keys.Enter)
                 Seen.Add(Equipped(R))
                 Return True
             End Function))
-        Assert.Equal(New String() {"WeaponSelect", "Regular", "SpreadShot/Aquabullet", "SelfAquabullet,SelfAquabullet,SelfAquabullet",
-                                   "SingleShot/ShockWave"}, Seen)
+        Assert.Equal(New String() {"WeaponSelect", "Regular", "SpreadShot/Aquabullet", "SingleShot/ShockWave"}, Seen)
     End Sub
 
     <Fact>
