@@ -69,7 +69,7 @@ Friend Class GameRun
     ''' <summary>The first step of most runs: any key skips the intro to the title screen.</summary>
     Public Shared Function SkipToTitle(ByVal G As GameRun) As Boolean
         If G.Mode <> "IPIntroscrn" Then Return False
-        G.Key(Keys.Space)
+        G.Press(Keys.Space)
         Return True
     End Function
 
@@ -113,14 +113,11 @@ Friend Class GameRun
         End Get
     End Property
 
-    ''' <summary>Presses and releases a key on the game's form.</summary>
-    Public Sub Key(ByVal K As Keys)
-        Hold(K, True) : Hold(K, False)
-    End Sub
-
-    ''' <summary>Presses and releases each key in turn; True, so a step can end with it.</summary>
+    ''' <summary>Presses and releases each key in turn on the game's form; True, so a step can end with it.</summary>
     Public Function Press(ByVal ParamArray K() As Keys) As Boolean
-        Array.ForEach(K, AddressOf Key)
+        For Each One As Keys In K
+            Hold(One, True) : Hold(One, False)
+        Next
         Return True
     End Function
 

@@ -12,7 +12,7 @@ Public Class LevelTests
     Private Shared Function WalkOutOfTheDoor(ByVal G As GameRun) As Boolean
         Dim Door As RectangleF = CType(G("Exitdoor"), RectangleF)
         G.SetPlayer("Loc", New RectangleF(Door.Left + 8, Door.Bottom - Loc(G).Height, Loc(G).Width, Loc(G).Height))
-        G.Key(Keys.Enter)
+        G.Press(Keys.Enter)
         Return True
     End Function
 
@@ -90,12 +90,12 @@ Public Class LevelTests
         GameRun.RunSteps(GameRun.NewGame(AddressOf WalkOutOfTheDoor, AddressOf NextPlay,
                                Function(G)
                                    ' Pause > go to level: the grid opens on 1-1, the level being played.
-                                   G.Key(Keys.Back) : G.Key(Keys.Down) : G.Key(Keys.Down) : G.Key(Keys.Enter)
+                                   G.Press(Keys.Back, Keys.Down, Keys.Down, Keys.Enter)
                                    Seen.Add(G.Mode & " " & G("Selexion").ToString)
                                    ' 1-2 was never reached: Enter does nothing.
-                                   G.Key(Keys.Right) : G.Key(Keys.Enter)
+                                   G.Press(Keys.Right, Keys.Enter)
                                    Seen.Add(G.Mode & " " & G("Selexion").ToString)
-                                   G.Key(Keys.Left) : G.Key(Keys.Enter)
+                                   G.Press(Keys.Left, Keys.Enter)
                                    Seen.Add(G.Mode & " " & Level(G))
                                    Return True
                                End Function,
@@ -119,7 +119,7 @@ Public Class LevelTests
                                Function(G)
                                    G.Hold(Keys.Right, False) : G.Hold(Keys.ShiftKey, False)
                                    Seen.Add(G("Player.HP").ToString)
-                                   G.Key(Keys.Enter)
+                                   G.Press(Keys.Enter)
                                    Seen.Add(G.Mode & " " & G("Player.HP").ToString & " " & Level(G) & " " & Loc(G).Left.ToString)
                                    ' No HP left dies the same way; Escape then quits.
                                    G.SetPlayer("HP", 0)
@@ -127,7 +127,7 @@ Public Class LevelTests
                                End Function,
                                Function(G)
                                    If G.Mode <> "YouDied" Then Return False
-                                   G.Key(Keys.Escape)
+                                   G.Press(Keys.Escape)
                                    Seen.Add(CBool(G("Running")).ToString)
                                    Return True
                                End Function))
@@ -138,9 +138,9 @@ Public Class LevelTests
     Private Shared Function GoToLevel(ByVal Major As Integer, ByVal Minor As Integer) As Func(Of GameRun, Boolean)
         Return Function(G)
                    CType(G("CompletedLev"), Boolean())((Major - 1) * 8 + Minor - 1) = True
-                   G.Key(Keys.Back) : G.Key(Keys.Down) : G.Key(Keys.Down) : G.Key(Keys.Enter)
+                   G.Press(Keys.Back, Keys.Down, Keys.Down, Keys.Enter)
                    G("Selexion") = (Major - 1) * 9 + Minor - 1
-                   G.Key(Keys.Enter)
+                   G.Press(Keys.Enter)
                    Return True
                End Function
     End Function
@@ -158,7 +158,7 @@ Public Class LevelTests
                                Function(G) G.Mode = "VictoryCutscene" AndAlso CInt(G("CtrTwo")) >= 160,
                                Function(G)
                                    Seen.Add(CType(G("CusText"), String())(0))
-                                   G.Key(Keys.Back)
+                                   G.Press(Keys.Back)
                                    Return True
                                End Function,
                                Function(G)

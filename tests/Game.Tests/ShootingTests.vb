@@ -79,7 +79,7 @@ Public Class ShootingTests
             Function(R)
                 Own(R, "OwnedBullets", 0, 3) : Own(R, "OwnedWeapons", 2, 17)
                 For Each K As Keys In {Keys.Z, Keys.Z, Keys.Z, Keys.Q, Keys.X, Keys.X, Keys.W}
-                    R.Key(K)
+                    R.Press(K)
                     Seen.Add(Equipped(R))
                 Next
                 Return True
@@ -156,12 +156,12 @@ Public Class ShootingTests
                 Function(R)
                     Dim All() As String = CType(R("AllFiles"), String())
                     For I As Integer = 1 To 10
-                        R.Key(Keys.Down)
+                        R.Press(Keys.Down)
                     Next
                     Seen.Add(R("TopIdx")) : Seen.Add(CType(R("ViewFiles"), String())(9) = IO.Path.GetFileName(All(10)))
                     Dim Target As Integer = Array.IndexOf(All.Select(Function(F) IO.Path.GetFileName(F)).ToArray(), "ZQLOAD.pft")
                     Do Until CInt(R("Selexion")) = Target
-                        R.Key(If(CInt(R("Selexion")) < Target, Keys.Down, Keys.Up))
+                        R.Press(If(CInt(R("Selexion")) < Target, Keys.Down, Keys.Up))
                     Loop
                     R.Press(Keys.Enter)
                     Seen.Add(R.Mode) : Seen.Add(Equipped(R))
@@ -233,7 +233,7 @@ Public Class ShootingTests
         For P As Integer = 0 To 19
             G.SetPlayer("WeaponType", CType(P, Project3.ShotPattern))
             G.SetPlayer("Shots", Enumerable.Range(0, 20).Select(Function(I) New Project3.SelfBullet(0, 0, 0, 0, 0, 0, 0)).ToArray())
-            G.Key(Keys.F)
+            G.Press(Keys.F)
             Counts.Add(Shots(G).Count(Function(S) S.Flying))
         Next
         Assert.Equal(New Integer() {1, 2, 3, 1, 1, 3, 3, 2, 2, 3, 4, 3, 3, 5, 4, 4, 5, 16, 6, 6}, Counts)
@@ -241,7 +241,7 @@ Public Class ShootingTests
         For B As Integer = 0 To 9
             G.SetPlayer("BulletType", CType(B, Project3.ShotTypes))
             G.SetPlayer("Direc", B Mod 2)
-            G.Key(Keys.F)
+            G.Press(Keys.F)
             Dim Last As Project3.SelfBullet = CType(G.Monsters(G.Monsters.Count - 1), Project3.SelfBullet)
             Kinds.Add(Last.GetType().Name & If(Last.Veloc.X > 0, ">", "<"))
         Next
@@ -255,13 +255,13 @@ Public Class ShootingTests
         G.SetPlayer("WeaponType", Project3.ShotPattern.SpreadShot)
         Dim Busy As Project3.SelfBullet = Shots(G)(1)
         Busy.Flying = True : G.Monsters.Add(Busy)
-        G.Key(Keys.F)
+        G.Press(Keys.F)
         Assert.Same(Busy, Shots(G)(1))
         Assert.Equal(3, G.Monsters.Count)
         Assert.Equal(3, Shots(G).Count(Function(S) S.Flying))
         ' A level load makes a new monster list: the shots still flying are gone from play.
         G("Q.Monsters") = New ArrayList()
-        G.Key(Keys.F)
+        G.Press(Keys.F)
         Assert.Equal(3, G.Monsters.Count)
         ' Before the Shockwave bullets are owned (as on reaching the title screen) nothing fires.
         G("Q.Monsters") = New ArrayList()

@@ -55,11 +55,11 @@ Public Class StartTests
     <InlineData(Keys.Enter, 3)>
     Public Sub QuitAndEscapeEndTheGameCleanly(ByVal Last As Keys, ByVal Downs As Integer)
         Dim G As GameRun = GameRun.Run(Function(R)
-                                           If R.Mode = "IPIntroscrn" Then R.Key(Keys.Space) : Return False
+                                           If R.Mode = "IPIntroscrn" Then R.Press(Keys.Space) : Return False
                                            For I As Integer = 1 To Downs
-                                               R.Key(Keys.Down)
+                                               R.Press(Keys.Down)
                                            Next
-                                           R.Key(Last)
+                                           R.Press(Last)
                                            Return False
                                        End Function)
         Assert.Matches("^End Execution \d+\s*$", GameRun.ErrorTxt())
@@ -106,7 +106,7 @@ Public Class StartTests
                 Function(R)
                     Seen.Add(R("DownKey"))
                     For I As Integer = 2 To 13
-                        R.Key(Keys.Down)
+                        R.Press(Keys.Down)
                     Next
                     Return R.Press(Keys.Enter)
                 End Function,
@@ -119,7 +119,7 @@ Public Class StartTests
                 Function(R)
                     Seen.Add(R("DownKey"))
                     For I As Integer = 1 To 14
-                        R.Key(Keys.Down)
+                        R.Press(Keys.Down)
                     Next
                     Return R.Press(Keys.Enter, Keys.Left)
                 End Function}).ToArray())
