@@ -110,7 +110,7 @@ Public Class LevelTests
     <Fact>
     Public Sub DyingThenEnterRetriesWithFullHealthAndEscapeQuits()
         Dim Seen As New List(Of String)
-        Dim Run As GameRun = GameRun.RunSteps(GameRun.NewGame(AddressOf WalkOutOfTheDoor, AddressOf NextPlay,
+        GameRun.RunSteps(GameRun.NewGame(AddressOf WalkOutOfTheDoor, AddressOf NextPlay,
                                Function(G)
                                    ' Run off the right end of the floor and fall below the map.
                                    G.Hold(Keys.Right, True) : G.Hold(Keys.ShiftKey, True)

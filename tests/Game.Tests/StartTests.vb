@@ -132,10 +132,10 @@ Public Class StartTests
 
     <Fact>
     Public Sub AnErrorInTheLoopLandsInErrorTxt()
-        Dim G As GameRun = GameRun.Run(Function(R)
-                                           If R.Mode = "OpenToMainscrn" Then R("CusText") = Nothing
-                                           Return False
-                                       End Function)
+        GameRun.Run(Function(R)
+                        If R.Mode = "OpenToMainscrn" Then R("CusText") = Nothing
+                        Return False
+                    End Function)
         Dim Text As String = GameRun.ErrorTxt()
         Assert.Contains("System.NullReferenceException", Text)
         Assert.Contains("OpToMainLoop", Text)
