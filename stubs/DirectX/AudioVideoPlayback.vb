@@ -4,7 +4,6 @@
 Namespace Microsoft.DirectX.AudioVideoPlayback
 
     Public Class Audio
-        Implements IDisposable
         Public Event Ending As EventHandler
         Public Event Pausing As EventHandler
         Public Event Starting As EventHandler
@@ -55,9 +54,6 @@ Namespace Microsoft.DirectX.AudioVideoPlayback
                 If Clock.IsRunning Then Clock.Restart() Else Clock.Reset()
             End Set
         End Property
-        Public Sub Dispose() Implements IDisposable.Dispose
-            RaiseEvent Disposing(Me, EventArgs.Empty)
-        End Sub
     End Class
 
 End Namespace
