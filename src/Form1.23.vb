@@ -1,5 +1,3 @@
-Option Explicit On
-
 Namespace Project3
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
