@@ -1,7 +1,9 @@
 // Stand-in for System.Management (WMI), which Mono does not implement (NotImplementedException).
 // Only what the Cashier calls: the query "Select * From Win32_BaseBoard" and the board's
 // "SerialNumber", read from the serial the OS exposes (/sys/class/dmi/id/board_serial on Linux).
-// Where none can be read, the query finds no object, as WMI does on a machine with no board entry.
+// Where that can't be read (missing, or root-only), the serial is this machine's own identity that
+// the OS exposes to every user, /etc/machine-id. Where neither can be read, the query finds no
+// object, as WMI does on a machine with no board entry.
 using System.Collections.Generic;
 using System.IO;
 
@@ -10,6 +12,7 @@ namespace System.Management
     public class ManagementObjectSearcher
     {
         const string BoardSerialFile = "/sys/class/dmi/id/board_serial";
+        const string MachineIdFile = "/etc/machine-id";
         readonly string queryString;
 
         public ManagementObjectSearcher(string queryString)
@@ -21,14 +24,23 @@ namespace System.Management
         {
             if (queryString.IndexOf("Win32_BaseBoard", StringComparison.OrdinalIgnoreCase) < 0)
                 throw new NotSupportedException(queryString);
-            string serial = null;
-            try
-            {
-                serial = File.ReadAllText(BoardSerialFile).Trim();
-            }
-            catch (Exception) { }
+            string serial = Read(BoardSerialFile);
+            if (string.IsNullOrEmpty(serial))
+                serial = Read(MachineIdFile);
             if (!string.IsNullOrEmpty(serial))
                 yield return new ManagementObject(new Dictionary<string, object> { { "SerialNumber", serial } });
+        }
+
+        static string Read(string path)
+        {
+            try
+            {
+                return File.ReadAllText(path).Trim();
+            }
+            catch (Exception)
+            {
+                return null;
+            }
         }
     }
 

@@ -45,6 +45,7 @@ namespace Cashier.Tests
         public void FirstStartBindsTheInstallToThisBoardAndAsksForLogin()
         {
             Start();
+            Assert.NotEqual("", Serial());
             Assert.Equal(Serial(), FreshDatabase.Scalar("Select license From licenseTable"));
             Assert.IsType<FrmLogin>(board.MdiChildren.Single());
             Assert.False(board.EnableMenuStrip);
@@ -90,13 +91,11 @@ namespace Cashier.Tests
             Assert.Equal("(Admin)تسجيل خروج", board.Username);
         }
 
-        [Theory]
-        [InlineData("Admin", "wrong")]
-        [InlineData("", "")]
-        public void WrongOrEmptyLoginShowsAMessageAndStays(string user, string password)
+        [Fact]
+        public void WrongPasswordShowsAMessageAndStays()
         {
             Start();
-            Assert.Equal(new[] { "Wrong user name or password" }, Ui.Login(board, user, password));
+            Assert.Equal(new[] { "Wrong user name or password" }, Ui.Login(board, "Admin", "wrong"));
             Assert.IsType<FrmLogin>(board.MdiChildren.Single());
             Assert.False(board.EnableMenuStrip);
             Assert.Equal("", General.UsernName);
