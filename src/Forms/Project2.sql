@@ -14,6 +14,8 @@ INSERT INTO UsersTable (UserName, Password, Authorization) VALUES ('Admin', 'adm
 INSERT INTO CasherTable (UserName, Background, CashState, CasherDate) VALUES ('Admin', 0, 0, datetime('now', 'localtime'));
 
 CREATE TABLE AttachmentsTable (ID INTEGER, ImageData OLEOBJECT);
+-- Row ID=1: the logo the close-cash slip prints, the blank placeholder (Resources/blank.png) until Add Attatchment replaces it.
+INSERT INTO AttachmentsTable (ID, ImageData) VALUES (1, X'89504e470d0a1a0a0000000d49484452000000100000001008060000001ff3ff610000001249444154789c63601805a360148c020800000410000155375ad00000000049454e44ae426082');
 CREATE TABLE BillSoldTable (ID INTEGER PRIMARY KEY AUTOINCREMENT, TotalPrice DOUBLE, Discount DOUBLE, UserName TEXT, BillDate DATETIME);
 CREATE TABLE ExpensesTable (ExpensesItem TEXT, ExpensesAmount DOUBLE, ExpensesDate DATETIME, UserName TEXT);
 CREATE TABLE BillDeletedHistory (TotalPrice DOUBLE, BillDate DATETIME, UserName TEXT);

@@ -90,25 +90,22 @@ namespace Cashier.Tests
         }
 
         [Fact]
-        public void AddAttachmentStoresThePickedImageAsRowOneAndReplacesIt()
+        public void AddAttachmentReplacesTheLogoInRowOne()
         {
-            foreach (Color color in new[] { Color.Red, Color.Blue })
+            string file = Path.GetTempFileName();
+            using (Bitmap bitmap = new Bitmap(4, 4)) { bitmap.SetPixel(0, 0, Color.Red); bitmap.Save(file, System.Drawing.Imaging.ImageFormat.Png); }
+            // The form is modal: once it shows, its path is filled and Save is clicked from
+            // its own message loop, and the message that follows is answered.
+            Ui.WhileOpen(() => Ui.Field<ToolStripMenuItem>(board, "AttachmenttoolStripMenuItem5").PerformClick(), f =>
             {
-                string file = Path.GetTempFileName();
-                using (Bitmap bitmap = new Bitmap(4, 4)) { bitmap.SetPixel(0, 0, color); bitmap.Save(file, System.Drawing.Imaging.ImageFormat.Png); }
-                // The form is modal: once it shows, its path is filled and Save is clicked from
-                // its own message loop, and the message that follows is answered.
-                Ui.WhileOpen(() => Ui.Field<ToolStripMenuItem>(board, "AttachmenttoolStripMenuItem5").PerformClick(), f =>
-                {
-                    if (f is FrmAttachments)
-                        f.BeginInvoke((Action)(() => Click(f, "btnSave", "txtPath", file)));
-                    else
-                        f.DialogResult = DialogResult.OK;
-                });
-                DataTable rows = FreshDatabase.Table("Select ID, ImageData From AttachmentsTable");
-                Assert.Equal(1L, rows.Rows.Cast<DataRow>().Single()["ID"]);
-                Assert.Equal(File.ReadAllBytes(file), rows.Rows[0]["ImageData"]);
-            }
+                if (f is FrmAttachments)
+                    f.BeginInvoke((Action)(() => Click(f, "btnSave", "txtPath", file)));
+                else
+                    f.DialogResult = DialogResult.OK;
+            });
+            DataTable rows = FreshDatabase.Table("Select ID, ImageData From AttachmentsTable");
+            Assert.Equal(1L, rows.Rows.Cast<DataRow>().Single()["ID"]);
+            Assert.Equal(File.ReadAllBytes(file), rows.Rows[0]["ImageData"]);
         }
 
         [Fact]

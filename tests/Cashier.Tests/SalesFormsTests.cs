@@ -1,8 +1,7 @@
 using System;
 using System.Data;
 using System.Drawing;
-using System.Drawing.Imaging;
-using System.IO;
+using System.Drawing.Printing;
 using System.Linq;
 using System.Windows.Forms;
 using Project3;
@@ -63,18 +62,14 @@ namespace Cashier.Tests
         public void CloseCashboxPrintsAndLogsTheShiftThenTheCashFormOpensTheNext()
         {
             DateTime start = DateTime.Now.AddHours(-2);
-            using (Bitmap logo = new Bitmap(30, 12))
-            using (MemoryStream png = new MemoryStream())
-            {
-                logo.Save(png, ImageFormat.Png);
-                FreshDatabase.Exec("Insert Into AttachmentsTable (ID, ImageData) Values (1, ?)", png.ToArray());
-            }
             FreshDatabase.Exec("Update CasherTable Set Background=20, CashState=1, CasherDate=? Where UserName='Admin'", start);
             FreshDatabase.Exec("Insert Into BillSoldTable (TotalPrice, Discount, UserName, BillDate) Values (30, 2, 'Admin', ?), (100, 0, 'Admin', ?), (50, 0, 'Other', ?)",
                 start.AddHours(1), start.AddHours(-1), start.AddHours(1));
             FreshDatabase.Exec("Insert Into ExpensesTable Values ('Milk', 4, ?, 'Admin')", start.AddMinutes(5));
             FreshDatabase.Exec("Insert Into BillDeletedHistory Values (6, ?, 'Admin')", start.AddMinutes(10));
             ToolStripMenuItem closeCashbox = Ui.Field<ToolStripMenuItem>(board, "CloseCashboxtoolStripMenuItem17");
+            int slipsPrinted = 0;
+            Ui.Field<PrintDocument>(board, "printDocumentCloseCash").EndPrint += (sender, e) => slipsPrinted++;
 
             Assert.Equal(new[] { "Close The Cash ???" }, Ui.Answer(DialogResult.No, closeCashbox.PerformClick));
             Assert.Equal(0L, FreshDatabase.Scalar("Select Count(*) From CashierMovementsStatementsTable"));
@@ -85,6 +80,7 @@ namespace Cashier.Tests
                 else f.DialogResult = DialogResult.Yes;
             });
             Assert.IsType<FrmCash>(shown.Last());
+            Assert.Equal(1, slipsPrinted);
             DataRow log = FreshDatabase.Table("Select * From CashierMovementsStatementsTable").Rows.Cast<DataRow>().Single();
             Assert.Equal(new object[] { "Admin", "02:00", 20.0, 30.0, 2.0, 4.0, 1.0, 6.0, 26.0 },
                 new[] { log["UserName"], ((string)log["CashierTime"]).Substring(3), log["CashBackground"], log["TotalSales"], log["TotalDiscount"],
