@@ -11,7 +11,7 @@ Partial Public Class Form1
     ''' one level, files\L0.dat; the grid's levels are files\L11.dat to files\L99.dat, zone digit
     ''' then level digit. Past a zone's last level (LevelMinor 10 or 11, as the victory cutscene and
     ''' ToNextLevel leave it, or 2 in zone 0) the next zone's level 1 follows. On a zone's level 8
-    ''' its boss joins the monsters.
+    ''' its boss joins the monsters. A level whose upgrade was found has no box.
     ''' </summary>
     Private Sub SetLevel()
         If LevelMinor >= 10 OrElse (LevelMajor = 0 AndAlso LevelMinor > 1) Then
@@ -45,6 +45,8 @@ Partial Public Class Form1
             End Select
         End If
         NewLevelInit()
+        ' A level whose upgrade was found leaves its box out, as GetUpgrade does after the pickup.
+        If LevelMajor >= 1 AndAlso HasUpgrade(((LevelMajor - 1) * 9) + (LevelMinor - 1)) Then Upgrade = RectangleF.Empty
     End Sub
 
     ''' <summary>

@@ -1,4 +1,4 @@
-''' <summary>Issue 4: the levels: new game, exit door, upgrades, level select, retry, bosses, static geometry.</summary>
+''' <summary>The levels: new game, exit door, upgrades, level select, retry, bosses, static geometry.</summary>
 Public Class LevelTests
     Private Shared Function Loc(ByVal G As GameRun) As RectangleF
         Return CType(G("Player.Loc"), RectangleF)
@@ -144,6 +144,30 @@ Public Class LevelTests
                    Return True
                End Function
     End Function
+
+    <Fact>
+    Public Sub AReplayedLevelWhoseUpgradeWasFoundDoesNotGiveItAgain()
+        Dim Box As RectangleF
+        Dim Seen As New List(Of String)
+        Dim Start As Integer
+        Dim TakeTheBox As Func(Of GameRun, Boolean) =
+            Function(G)
+                If CType(G("Upgrade"), RectangleF).Width > 0 Then Box = CType(G("Upgrade"), RectangleF)
+                G.SetPlayer("Loc", New RectangleF(Box.Left, Box.Bottom - Loc(G).Height, Loc(G).Width, Loc(G).Height))
+                Start = CInt(G("Tick"))
+                Return True
+            End Function
+        Dim ShotsAfterAWhile As Func(Of GameRun, Boolean) =
+            Function(G)
+                If CInt(G("Tick")) < Start + 10 Then Return False
+                Seen.Add(CType(G("Player.Shots"), Array).Length.ToString & " " & CType(G("Upgrade"), RectangleF).Width.ToString)
+                Return True
+            End Function
+        ' 1-5 holds an AmmoUp: three shots become four.
+        GameRun.RunSteps(GameRun.NewGame(AddressOf WalkOutOfTheDoor, AddressOf NextPlay, GoToLevel(1, 5), AddressOf NextPlay, TakeTheBox, ShotsAfterAWhile,
+                                         GoToLevel(1, 5), AddressOf NextPlay, TakeTheBox, ShotsAfterAWhile))
+        Assert.Equal(New String() {"4 0", "4 0"}, Seen)
+    End Sub
 
     <Fact>
     Public Sub TheBossLevelHasItsBossWhoseDeathPlaysTheCutsceneThenTheNextZone()
