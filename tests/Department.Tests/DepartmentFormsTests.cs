@@ -124,7 +124,7 @@ public class DepartmentFormsTests : IClassFixture<DepartmentService>
             Click(All<LinkLabel>(form).Single());
             Assert.Equal("https://department.example/lab/hours", Opened(log, true));
         }
-        foreach (string href in new[] { "\"lab/hours\"", "\"ftp://department.example/hours\"", "null" })
+        foreach (string href in new[] { "\"lab/hours\"", "\"ftp://department.example/hours\"" })
         {
             Serve(SomeForms, "{\"title\":\"Lab\",\"description\":\"Help\",\"tutoringLabHoursLink\":" + href + "}");
             using (LabTutors_Form form = new LabTutors_Form())

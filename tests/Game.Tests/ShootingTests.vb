@@ -1,4 +1,4 @@
-''' <summary>Issue 5: shooting (NewShot), weapons and bullets, weapon select, save and load.</summary>
+''' <summary>Shooting (NewShot), weapons and bullets, weapon select, save and load.</summary>
 Public Class ShootingTests
     Private Shared Sub Own(ByVal G As GameRun, ByVal List As String, ByVal ParamArray Idx() As Integer)
         For Each I As Integer In Idx

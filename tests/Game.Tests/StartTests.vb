@@ -1,4 +1,4 @@
-''' <summary>Issue 3: the start, the title screen, options, controls and error.txt.</summary>
+''' <summary>The start, the title screen, options, controls and error.txt.</summary>
 Public Class StartTests
 
     Private Shared Function Music(ByVal G As GameRun) As String
