@@ -264,8 +264,10 @@ namespace Project3.Forms
                 }
 
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                General.conn.Close();
+                MessageBox.Show(ex.Message);
             }
 
         }
@@ -431,7 +433,7 @@ namespace Project3.Forms
                 daCashDate.SelectCommand.Parameters.AddWithValue("@UserName", General.UsernName);
                 daCashDate.Fill(dtCashDate);
                 // Row 0 is the cashier's own CasherTable row. If the user has no row, the indexer
-                // throws, and the catch below leaves the page blank with nothing logged.
+                // throws; the catch below hands the error on to Close Cashbox, nothing logged.
                 double ArrodaCash = Convert.ToDouble(dtCashDate.Rows[0][0]);
                 DateTime Date = Convert.ToDateTime(dtCashDate.Rows[0][1]);
                 dtSalesDiscount.Clear();
@@ -535,6 +537,8 @@ namespace Project3.Forms
             }
             catch (Exception)
             {
+                General.conn.Close();
+                throw;
             }
         }
 

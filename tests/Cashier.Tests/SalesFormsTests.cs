@@ -91,6 +91,18 @@ namespace Cashier.Tests
         }
 
         [Fact]
+        public void CloseCashboxWhoseSlipFailsSaysWhyAndKeepsTheShiftOpen()
+        {
+            DateTime start = DateTime.Now.AddHours(-2);
+            FreshDatabase.Exec("Update CasherTable Set CasherDate=? Where UserName='Admin'", start);
+            FreshDatabase.Exec("Delete From AttachmentsTable");
+            var shown = Ui.WhileOpen(Ui.Field<ToolStripMenuItem>(board, "CloseCashboxtoolStripMenuItem17").PerformClick, f => f.DialogResult = DialogResult.Yes);
+            Assert.Equal(new[] { "Close The Cash ???", "There is no row at position 0." }, shown.Select(Ui.MessageText));
+            Assert.Equal(start, FreshDatabase.Scalar("Select CasherDate From CasherTable Where UserName='Admin'"));
+            Assert.Equal(0L, FreshDatabase.Scalar("Select Count(*) From CashierMovementsStatementsTable"));
+        }
+
+        [Fact]
         public void CashFormStoresNoCashThatIsNotANumber()
         {
             General.Language = "ar-JO";
