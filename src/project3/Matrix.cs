@@ -50,7 +50,7 @@ namespace project3{
 
 			// Forward pass: normalise each pivot to 1 and clear entries below it.
 			for (int row = 0; row < matrix_.Count; row ++){
-				if (row == matrix_.Count && matrix_[row][row] == 0){
+				if (row == matrix_.Count - 1 && matrix_[row][row] == 0){
 					return;
 				}
 
