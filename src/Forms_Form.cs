@@ -50,7 +50,6 @@ namespace Project3
                 formLink.AutoSize = true;
                 string formName = form.formName;
                 formLink.Text = formName;
-                int length = form.formName.Length;
                 // For these four names the stored href loses its last character before use; an
                 // empty href here would make Substring throw.
                 if (formName.Equals("Proposal Approval") || formName.Equals("Defense Announcement") || formName.Equals("Title Page") || formName.Equals("Final Approval"))
@@ -59,7 +58,7 @@ namespace Project3
                 }
                 // One link spans the whole name, from 0 to its length, and carries the href as
                 // LinkData.
-                formLink.Links.Add(0, length, form.href);
+                formLink.Links.Add(0, form.formName.Length, form.href);
                 formLink.Font = new Font("Segoe UI", 12);
                 formLink.LinkColor = Color.FromArgb(49, 110, 146);
                 formLink.LinkClicked += form_link_LinkClicked;
@@ -81,8 +80,7 @@ namespace Project3
                 LinkLabel formLink = new LinkLabel();
                 formLink.AutoSize = true;
                 formLink.Text = form.formName;
-                int length = form.formName.Length;
-                formLink.Links.Add(0, length, form.href);
+                formLink.Links.Add(0, form.formName.Length, form.href);
                 formLink.Font = new Font("Segoe UI", 12);
                 formLink.LinkColor = Color.FromArgb(49, 110, 146);
                 formLink.LinkClicked += form_link_LinkClicked;

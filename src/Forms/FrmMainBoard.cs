@@ -417,7 +417,7 @@ namespace Project3.Forms
         {
             try
             {
-                int imageheight = 75;
+                int imagewidth = 75;
                 int y = General.height;
                 e.Graphics.PageUnit = GraphicsUnit.Millimeter;
                 // Fill appends to dtAttachments without clearing it first, so Rows[0] stays the
@@ -427,7 +427,7 @@ namespace Project3.Forms
                 Image image1 = ByteArrayToImage((byte[])dtAttachments.Rows[0]["ImageData"]);
                 // PageUnit is millimetres, so the logo is 75 mm wide and General.height mm tall.
                 // Text starts at that same y and moves down in mm steps.
-                e.Graphics.DrawImage(image1, 0, 0, imageheight, y);
+                e.Graphics.DrawImage(image1, 0, 0, imagewidth, y);
                 dtCashDate.Clear();
                 daCashDate = new OleDbDataAdapter("Select Background,CasherDate From CasherTable  Where  UserName =?", General.conn);
                 daCashDate.SelectCommand.Parameters.AddWithValue("@UserName", General.UsernName);
@@ -591,8 +591,7 @@ namespace Project3.Forms
         {
             // convert byte array to memory stream
             System.IO.MemoryStream ms = new System.IO.MemoryStream();
-            byte[] x = (byte[])b;
-            ms.Write(x, 0, Convert.ToInt32(x.Length));
+            ms.Write(b, 0, b.Length);
 
             // create new Bitmap from memory stream
             Bitmap bm = new Bitmap(ms, false);

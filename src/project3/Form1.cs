@@ -8,7 +8,7 @@ namespace project3
     public partial class Form1 : Form
     {
         /// <summary>
-        /// PT_SIZE is never read below; the point markers use a literal 10-pixel radius.
+        /// PT_SIZE is the width of the point markers, drawn 10 pixels out from each point.
         /// MAXIMUM_PTS is the cap that checkBoxAdd_Paint enforces.
         /// </summary>
         const int PT_SIZE = 20, MAXIMUM_PTS = 20;
@@ -535,11 +535,11 @@ namespace project3
                 foreach (PointF pt in ptList_)
                 {
                     color_ = Color.LightGreen;
-                    graphics_.FillEllipse(new SolidBrush(color_), pt.X - 10, pt.Y - 10, 2 * 10, 2 * 10);
+                    graphics_.FillEllipse(new SolidBrush(color_), pt.X - 10, pt.Y - 10, PT_SIZE, PT_SIZE);
                     color_ = Color.Black;
                     pen_.Color = color_;
                     pen_.Width = 2.0f;
-                    graphics_.DrawEllipse(pen_, pt.X - 10, pt.Y - 10, 2 * 10, 2 * 10);
+                    graphics_.DrawEllipse(pen_, pt.X - 10, pt.Y - 10, PT_SIZE, PT_SIZE);
                 }
             }
         }
@@ -649,8 +649,7 @@ namespace project3
         {
             int degree = trackBarD.Value;
             int intervalCount = ptList_.Count + degree + 1;
-            string TBKnotText = textBoxKnot.Text;
-            string[] words = TBKnotText.Split(' ');
+            string[] words = textBoxKnot.Text.Split(' ');
             List<string> list = new List<string>();
             int i = words.Length;
             if (i>1)
