@@ -299,23 +299,23 @@ Public Class BossOne
                     vvx = CSng(4.0# * Math.Cos(Math.PI / 4.0#))
                     vvy = CSng(4.0# * Math.Sin(Math.PI / 4.0#))
 
-                    Q.Monsters.Add(New Bullet(mr.X + 8.0!, mr.Y + MYWIDTH, CType(vvx, Single), CType(vvy, Single), 0.0!, 0.0!, 60))
-                    Q.Monsters.Add(New Bullet(mr.X + 8.0!, mr.Y + MYWIDTH, CType(vvy, Single), CType(-vvx, Single), 0.0!, 0.0!, 60))
-                    Q.Monsters.Add(New Bullet(mr.X + 8.0!, mr.Y + MYWIDTH, CType(-vvx, Single), CType(-vvy, Single), 0.0!, 0.0!, 60))
-                    Q.Monsters.Add(New Bullet(mr.X + 8.0!, mr.Y + MYWIDTH, CType(-vvy, Single), CType(vvx, Single), 0.0!, 0.0!, 60))
+                    Q.Monsters.Add(New Bullet(mr.X + 8.0!, mr.Y + MYWIDTH, vvx, vvy, 0.0!, 0.0!, 60))
+                    Q.Monsters.Add(New Bullet(mr.X + 8.0!, mr.Y + MYWIDTH, vvy, -vvx, 0.0!, 0.0!, 60))
+                    Q.Monsters.Add(New Bullet(mr.X + 8.0!, mr.Y + MYWIDTH, -vvx, -vvy, 0.0!, 0.0!, 60))
+                    Q.Monsters.Add(New Bullet(mr.X + 8.0!, mr.Y + MYWIDTH, -vvy, vvx, 0.0!, 0.0!, 60))
 
                     vvx = CSng(4.0# * Math.Cos(Math.PI / 8.0#))
                     vvy = CSng(4.0# * Math.Sin(Math.PI / 8.0#))
 
-                    Q.Monsters.Add(New Bullet(mr.X + 8.0!, mr.Y + MYWIDTH, CType(vvx, Single), CType(vvy, Single), 0.0!, 0.0!, 60))
-                    Q.Monsters.Add(New Bullet(mr.X + 8.0!, mr.Y + MYWIDTH, CType(vvy, Single), CType(-vvx, Single), 0.0!, 0.0!, 60))
-                    Q.Monsters.Add(New Bullet(mr.X + 8.0!, mr.Y + MYWIDTH, CType(-vvx, Single), CType(-vvy, Single), 0.0!, 0.0!, 60))
-                    Q.Monsters.Add(New Bullet(mr.X + 8.0!, mr.Y + MYWIDTH, CType(-vvy, Single), CType(vvx, Single), 0.0!, 0.0!, 60))
+                    Q.Monsters.Add(New Bullet(mr.X + 8.0!, mr.Y + MYWIDTH, vvx, vvy, 0.0!, 0.0!, 60))
+                    Q.Monsters.Add(New Bullet(mr.X + 8.0!, mr.Y + MYWIDTH, vvy, -vvx, 0.0!, 0.0!, 60))
+                    Q.Monsters.Add(New Bullet(mr.X + 8.0!, mr.Y + MYWIDTH, -vvx, -vvy, 0.0!, 0.0!, 60))
+                    Q.Monsters.Add(New Bullet(mr.X + 8.0!, mr.Y + MYWIDTH, -vvy, vvx, 0.0!, 0.0!, 60))
 
-                    Q.Monsters.Add(New Bullet(mr.X + 8.0!, mr.Y + MYWIDTH, CType(vvx, Single), CType(-vvy, Single), 0.0!, 0.0!, 60))
-                    Q.Monsters.Add(New Bullet(mr.X + 8.0!, mr.Y + MYWIDTH, CType(vvy, Single), CType(vvx, Single), 0.0!, 0.0!, 60))
-                    Q.Monsters.Add(New Bullet(mr.X + 8.0!, mr.Y + MYWIDTH, CType(-vvx, Single), CType(vvy, Single), 0.0!, 0.0!, 60))
-                    Q.Monsters.Add(New Bullet(mr.X + 8.0!, mr.Y + MYWIDTH, CType(-vvy, Single), CType(-vvx, Single), 0.0!, 0.0!, 60))
+                    Q.Monsters.Add(New Bullet(mr.X + 8.0!, mr.Y + MYWIDTH, vvx, -vvy, 0.0!, 0.0!, 60))
+                    Q.Monsters.Add(New Bullet(mr.X + 8.0!, mr.Y + MYWIDTH, vvy, vvx, 0.0!, 0.0!, 60))
+                    Q.Monsters.Add(New Bullet(mr.X + 8.0!, mr.Y + MYWIDTH, -vvx, vvy, 0.0!, 0.0!, 60))
+                    Q.Monsters.Add(New Bullet(mr.X + 8.0!, mr.Y + MYWIDTH, -vvy, -vvx, 0.0!, 0.0!, 60))
 
                     attacked = True
                 Case AtkSetOne.ThreeShots

@@ -49,10 +49,10 @@ Public Class Upsilon
         Dim Mini As Single = 1
         ' \ binds tighter than Mod, so this is (internalcounter \ 2) Mod 4.
         Dim Frame As Integer = internalcounter \ 2 Mod 4
-        vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, CType(-1, Integer), 0.25F * Frame, 0)
-        vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2 * Mini, 0, CType(-1, Integer), 0.25F * Frame, 1)
-        vs(CI + 2) = New CustomVertex.PositionColoredTextured(2 * Mini, 0, 0, CType(-1, Integer), 0.25F * (Frame + 1), 0)
-        vs(CI + 3) = New CustomVertex.PositionColoredTextured(2 * Mini, 2 * Mini, 0, CType(-1, Integer), 0.25F * (Frame + 1), 1)
+        vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, -1, 0.25F * Frame, 0)
+        vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2 * Mini, 0, -1, 0.25F * Frame, 1)
+        vs(CI + 2) = New CustomVertex.PositionColoredTextured(2 * Mini, 0, 0, -1, 0.25F * (Frame + 1), 0)
+        vs(CI + 3) = New CustomVertex.PositionColoredTextured(2 * Mini, 2 * Mini, 0, -1, 0.25F * (Frame + 1), 1)
     End Sub
 
     Public Function Harm(ByVal Q As LevelSuite, ByVal BY As ShotTypes, ByVal ISpd As Single) As Boolean Implements Project3.IMonster.Harm
@@ -200,27 +200,27 @@ Public Class Gobblet
         Dim Fr As Integer = internalcounter Mod 4
         If goingleft Then
             If state = GobbletStates.Dropped OrElse state = GobbletStates.Dropping Then
-                vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, CType(-1, Integer), Fr * 0.2F, 0)
-                vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, CType(-1, Integer), Fr * 0.2F, 0.5F)
-                vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, CType(-1, Integer), (Fr + 1) * 0.2F, 0)
-                vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, CType(-1, Integer), (Fr + 1) * 0.2F, 0.5F)
+                vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, -1, Fr * 0.2F, 0)
+                vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, -1, Fr * 0.2F, 0.5F)
+                vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, -1, (Fr + 1) * 0.2F, 0)
+                vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, -1, (Fr + 1) * 0.2F, 0.5F)
             Else
-                vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, CType(-1, Integer), 0.8F, 0)
-                vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, CType(-1, Integer), 0.8F, 0.5F)
-                vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, CType(-1, Integer), 1, 0)
-                vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, CType(-1, Integer), 1, 0.5F)
+                vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, -1, 0.8F, 0)
+                vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, -1, 0.8F, 0.5F)
+                vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, -1, 1, 0)
+                vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, -1, 1, 0.5F)
             End If
         Else
             If state = GobbletStates.Dropped OrElse state = GobbletStates.Dropping Then
-                vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, CType(-1, Integer), Fr * 0.2F, 0.5F)
-                vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, CType(-1, Integer), Fr * 0.2F, 1)
-                vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, CType(-1, Integer), (Fr + 1) * 0.2F, 0.5F)
-                vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, CType(-1, Integer), (Fr + 1) * 0.2F, 1)
+                vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, -1, Fr * 0.2F, 0.5F)
+                vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, -1, Fr * 0.2F, 1)
+                vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, -1, (Fr + 1) * 0.2F, 0.5F)
+                vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, -1, (Fr + 1) * 0.2F, 1)
             Else
-                vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, CType(-1, Integer), 0.8F, 0.5F)
-                vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, CType(-1, Integer), 0.8F, 1)
-                vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, CType(-1, Integer), 1, 0.5F)
-                vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, CType(-1, Integer), 1, 1)
+                vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, -1, 0.8F, 0.5F)
+                vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, -1, 0.8F, 1)
+                vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, -1, 1, 0.5F)
+                vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, -1, 1, 1)
             End If
         End If
     End Sub
@@ -441,14 +441,14 @@ Public Class Electrico2
         ' Each pair of counter values picks one of four 0.25-wide columns. Values outside 0-7
         ' write nothing and leave vs unchanged at CI.
         Select Case internalcounter
-            Case 0, 1 : vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, CType(-1, Integer), 0, 0) : vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, CType(-1, Integer), 0, 1)
-                vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, CType(-1, Integer), 0.25F, 0) : vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, CType(-1, Integer), 0.25F, 1)
-            Case 2, 3 : vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, CType(-1, Integer), 0.25F, 0) : vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, CType(-1, Integer), 0.25F, 1)
-                vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, CType(-1, Integer), 0.5F, 0) : vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, CType(-1, Integer), 0.5F, 1)
-            Case 4, 5 : vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, CType(-1, Integer), 0.5F, 0) : vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, CType(-1, Integer), 0.5F, 1)
-                vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, CType(-1, Integer), 0.75F, 0) : vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, CType(-1, Integer), 0.75F, 1)
-            Case 6, 7 : vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, CType(-1, Integer), 0.75F, 0) : vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, CType(-1, Integer), 0.75F, 1)
-                vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, CType(-1, Integer), 1, 0) : vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, CType(-1, Integer), 1, 1)
+            Case 0, 1 : vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, -1, 0, 0) : vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, -1, 0, 1)
+                vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, -1, 0.25F, 0) : vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, -1, 0.25F, 1)
+            Case 2, 3 : vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, -1, 0.25F, 0) : vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, -1, 0.25F, 1)
+                vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, -1, 0.5F, 0) : vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, -1, 0.5F, 1)
+            Case 4, 5 : vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, -1, 0.5F, 0) : vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, -1, 0.5F, 1)
+                vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, -1, 0.75F, 0) : vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, -1, 0.75F, 1)
+            Case 6, 7 : vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, -1, 0.75F, 0) : vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, -1, 0.75F, 1)
+                vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, -1, 1, 0) : vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, -1, 1, 1)
         End Select
 
     End Sub

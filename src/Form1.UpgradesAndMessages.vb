@@ -720,7 +720,7 @@ Partial Public Class Form1
         End If
         ' True only when the check reports a wall kick while the player is airborne. Every other
         ' result clears it on each call.
-        Player.WKReady = CBool(Ret.RetState = SuiteReturnType.Wallkick AndAlso Player.IsJumping)
+        Player.WKReady = Ret.RetState = SuiteReturnType.Wallkick AndAlso Player.IsJumping
         ' Checked again after the wall/slope step, because a slope landing replaces LeftEnd and
         ' moves the player. This version does not reset the platform indexes or IsClimbing.
         If Player.Loc.Right < Player.LeftEnd AndAlso Player.IsJumping = False Then
@@ -776,7 +776,7 @@ Partial Public Class Form1
             Player.RH = Ret.TrpValue.RightHeight
         End If
         ' True only for a wall-kick result while still airborne. Every other result clears it.
-        Player.WKReady = CBool(Ret.RetState = SuiteReturnType.Wallkick AndAlso Player.IsJumping)
+        Player.WKReady = Ret.RetState = SuiteReturnType.Wallkick AndAlso Player.IsJumping
         ' Rechecked after the slope step, because a landing replaces RightEnd and moves the
         ' player.
         If Player.Loc.Left > Player.RightEnd AndAlso Player.IsJumping = False Then

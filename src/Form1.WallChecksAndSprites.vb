@@ -297,16 +297,16 @@ Partial Public Class Form1
         ' later coins never shift position in the buffer.
         For Each Coin In Q.Coins
             If Not Coin.IsEmpty Then
-                vs(Count) = New CustomVertex.PositionColoredTextured(Coin.Left, Coin.Top, -30, CInt(&HFFFFFFFF), 0, 0)
-                vs(Count + 1) = New CustomVertex.PositionColoredTextured(Coin.Right, Coin.Top, -30, CInt(&HFFFFFFFF), 1, 0)
-                vs(Count + 2) = New CustomVertex.PositionColoredTextured(Coin.Left, Coin.Bottom, -30, CInt(&HFFFFFFFF), 0, 1)
-                vs(Count + 3) = New CustomVertex.PositionColoredTextured(Coin.Right, Coin.Bottom, -30, CInt(&HFFFFFFFF), 1, 1)
+                vs(Count) = New CustomVertex.PositionColoredTextured(Coin.Left, Coin.Top, -30, &HFFFFFFFF, 0, 0)
+                vs(Count + 1) = New CustomVertex.PositionColoredTextured(Coin.Right, Coin.Top, -30, &HFFFFFFFF, 1, 0)
+                vs(Count + 2) = New CustomVertex.PositionColoredTextured(Coin.Left, Coin.Bottom, -30, &HFFFFFFFF, 0, 1)
+                vs(Count + 3) = New CustomVertex.PositionColoredTextured(Coin.Right, Coin.Bottom, -30, &HFFFFFFFF, 1, 1)
             Else
                 ' Empty coins still fill their slot but sit at depth -301 instead of -30.
-                vs(Count) = New CustomVertex.PositionColoredTextured(Coin.Left, Coin.Top, -301, CInt(&HFFFFFFFF), 0, 0)
-                vs(Count + 1) = New CustomVertex.PositionColoredTextured(Coin.Right, Coin.Top, -301, CInt(&HFFFFFFFF), 1, 0)
-                vs(Count + 2) = New CustomVertex.PositionColoredTextured(Coin.Left, Coin.Bottom, -301, CInt(&HFFFFFFFF), 0, 1)
-                vs(Count + 3) = New CustomVertex.PositionColoredTextured(Coin.Right, Coin.Bottom, -301, CInt(&HFFFFFFFF), 1, 1)
+                vs(Count) = New CustomVertex.PositionColoredTextured(Coin.Left, Coin.Top, -301, &HFFFFFFFF, 0, 0)
+                vs(Count + 1) = New CustomVertex.PositionColoredTextured(Coin.Right, Coin.Top, -301, &HFFFFFFFF, 1, 0)
+                vs(Count + 2) = New CustomVertex.PositionColoredTextured(Coin.Left, Coin.Bottom, -301, &HFFFFFFFF, 0, 1)
+                vs(Count + 3) = New CustomVertex.PositionColoredTextured(Coin.Right, Coin.Bottom, -301, &HFFFFFFFF, 1, 1)
             End If
             Count += 4
         Next
@@ -350,10 +350,10 @@ Partial Public Class Form1
         ' 26, so U runs from 0.8125 to 0.84375.
         Dvd /= FRAMEDIVCONST
         Const Count As Integer = 0
-        vs(Count) = New CustomVertex.PositionColoredTextured(-Wyd, -Hyt, 0, CInt(&HFFFFFFFF), Dvd + 0, 0)
-        vs(Count + 1) = New CustomVertex.PositionColoredTextured(-Wyd, Hyt, 0, CInt(&HFFFFFFFF), Dvd + 0, 1)
-        vs(Count + 2) = New CustomVertex.PositionColoredTextured(Wyd, -Hyt, 0, CInt(&HFFFFFFFF), Dvd + 1 / FRAMEDIVCONST, 0)
-        vs(Count + 3) = New CustomVertex.PositionColoredTextured(Wyd, Hyt, 0, CInt(&HFFFFFFFF), Dvd + 1 / FRAMEDIVCONST, 1)
+        vs(Count) = New CustomVertex.PositionColoredTextured(-Wyd, -Hyt, 0, &HFFFFFFFF, Dvd + 0, 0)
+        vs(Count + 1) = New CustomVertex.PositionColoredTextured(-Wyd, Hyt, 0, &HFFFFFFFF, Dvd + 0, 1)
+        vs(Count + 2) = New CustomVertex.PositionColoredTextured(Wyd, -Hyt, 0, &HFFFFFFFF, Dvd + 1 / FRAMEDIVCONST, 0)
+        vs(Count + 3) = New CustomVertex.PositionColoredTextured(Wyd, Hyt, 0, &HFFFFFFFF, Dvd + 1 / FRAMEDIVCONST, 1)
         Dim Mnstr As IMonster
         Dim VT As Vector3 = CType(Bits(Count), Vector3)
         Mx(Count) = Matrix.Identity

@@ -62,10 +62,10 @@ Public Class Gregbird
                 al = 0.333F
                 ar = 0.667F
         End Select
-        vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, CInt(&HFFFFFFFF), al, at)
-        vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, CInt(&HFFFFFFFF), al, ab)
-        vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, CInt(&HFFFFFFFF), ar, at)
-        vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, CInt(&HFFFFFFFF), ar, ab)
+        vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, &HFFFFFFFF, al, at)
+        vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, &HFFFFFFFF, al, ab)
+        vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, &HFFFFFFFF, ar, at)
+        vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, &HFFFFFFFF, ar, ab)
     End Sub
 
     Public ReadOnly Property Height As Single Implements IMonster.Height

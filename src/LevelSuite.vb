@@ -406,9 +406,9 @@ Public Class LevelSuite
                 ' use it.
                 If Meta1 > Meta2 Then
                     ' MobileWall item has a higher priority than another; switch and recompute
-                    Dim Dx As IWallmove = CType(M1, IWallmove)
-                    M1 = CType(M, IWallmove)
-                    M = CType(Dx, IWallmove)
+                    Dim Dx As IWallmove = M1
+                    M1 = M
+                    M = Dx
                     Meta1 = Meta2
                     Mobilewalls(X) = M1
                     Mobilewalls(Y) = M

@@ -82,32 +82,32 @@ Public Class DarkStep
                 ' Colour -1 is ARGB white at full alpha, leaving the texture untinted. This quad
                 ' spans -1..1 around the origin, while the other types use 0..2.
                 vs(CI) = New CustomVertex.PositionColoredTextured( _
-                    -1, -1, 0, CType(-1, Integer), nx, 0)
+                    -1, -1, 0, -1, nx, 0)
                 vs(CI + 1) = New CustomVertex.PositionColoredTextured( _
-                    -1, 1, 0, CType(-1, Integer), nx, 1 / 2)
+                    -1, 1, 0, -1, nx, 1 / 2)
                 vs(CI + 2) = New CustomVertex.PositionColoredTextured( _
-                    1, -1, 0, CType(-1, Integer), nx + (1 / 8), 0)
+                    1, -1, 0, -1, nx + (1 / 8), 0)
                 vs(CI + 3) = New CustomVertex.PositionColoredTextured( _
-                    1, 1, 0, CType(-1, Integer), nx + (1 / 8), 1 / 2)
+                    1, 1, 0, -1, nx + (1 / 8), 1 / 2)
             Else
                 vs(CI) = New CustomVertex.PositionColoredTextured( _
-                    -1, -1, 0, CType(-1, Integer), nx, 1 / 2)
+                    -1, -1, 0, -1, nx, 1 / 2)
                 vs(CI + 1) = New CustomVertex.PositionColoredTextured( _
-                    -1, 1, 0, CType(-1, Integer), nx, 1)
+                    -1, 1, 0, -1, nx, 1)
                 vs(CI + 2) = New CustomVertex.PositionColoredTextured( _
-                    1, -1, 0, CType(-1, Integer), nx + (1 / 8), 1 / 2)
+                    1, -1, 0, -1, nx + (1 / 8), 1 / 2)
                 vs(CI + 3) = New CustomVertex.PositionColoredTextured( _
-                    1, 1, 0, CType(-1, Integer), nx + (1 / 8), 1)
+                    1, 1, 0, -1, nx + (1 / 8), 1)
             End If
         Else
             vs(CI) = New CustomVertex.PositionColoredTextured( _
-                0, 0, 0, CType(-1, Integer), nx, 1 / 2)
+                0, 0, 0, -1, nx, 1 / 2)
             vs(CI + 1) = New CustomVertex.PositionColoredTextured( _
-                0, 0, 0, CType(-1, Integer), nx, 1)
+                0, 0, 0, -1, nx, 1)
             vs(CI + 2) = New CustomVertex.PositionColoredTextured( _
-                0, 0, 0, CType(-1, Integer), nx + (1 / 8), 1 / 2)
+                0, 0, 0, -1, nx + (1 / 8), 1 / 2)
             vs(CI + 3) = New CustomVertex.PositionColoredTextured( _
-                0, 0, 0, CType(-1, Integer), nx + (1 / 8), 1)
+                0, 0, 0, -1, nx + (1 / 8), 1)
         End If
     End Sub
     Public ReadOnly Property Height() As Single Implements IMonster.Height
@@ -129,7 +129,7 @@ Public Class DarkStep
     End Property
     Public ReadOnly Property ID() As Integer Implements IMonster.ID
         Get
-            Return CType(87, Integer)
+            Return 87
         End Get
     End Property
     Public ReadOnly Property Rect() As RectangleF Implements IMonster.Rect
@@ -196,22 +196,22 @@ Public Class SilverStep
 
         If goingleft Then
             vs(CI) = New CustomVertex.PositionColoredTextured( _
-                0, 0, 0, CType(-1, Integer), nx, 0)
+                0, 0, 0, -1, nx, 0)
             vs(CI + 1) = New CustomVertex.PositionColoredTextured( _
-                0, 2, 0, CType(-1, Integer), nx, 1 / 2)
+                0, 2, 0, -1, nx, 1 / 2)
             vs(CI + 2) = New CustomVertex.PositionColoredTextured( _
-                2, 0, 0, CType(-1, Integer), nx + (1 / 8), 0)
+                2, 0, 0, -1, nx + (1 / 8), 0)
             vs(CI + 3) = New CustomVertex.PositionColoredTextured( _
-                2, 2, 0, CType(-1, Integer), nx + (1 / 8), 1 / 2)
+                2, 2, 0, -1, nx + (1 / 8), 1 / 2)
         Else
             vs(CI) = New CustomVertex.PositionColoredTextured( _
-                0, 0, 0, CType(-1, Integer), nx, 1 / 2)
+                0, 0, 0, -1, nx, 1 / 2)
             vs(CI + 1) = New CustomVertex.PositionColoredTextured( _
-                0, 2, 0, CType(-1, Integer), nx, 1)
+                0, 2, 0, -1, nx, 1)
             vs(CI + 2) = New CustomVertex.PositionColoredTextured( _
-                2, 0, 0, CType(-1, Integer), nx + (1 / 8), 1 / 2)
+                2, 0, 0, -1, nx + (1 / 8), 1 / 2)
             vs(CI + 3) = New CustomVertex.PositionColoredTextured( _
-                2, 2, 0, CType(-1, Integer), nx + (1 / 8), 1)
+                2, 2, 0, -1, nx + (1 / 8), 1)
         End If
     End Sub
     Public Function Harm(ByVal Q As LevelSuite, ByVal BY As ShotTypes, ByVal ISpd As Single) As Boolean Implements IMonster.Harm
@@ -237,7 +237,7 @@ Public Class SilverStep
     End Property
     Public ReadOnly Property ID() As Integer Implements IMonster.ID
         Get
-            Return CType(94, Integer)
+            Return 94
         End Get
     End Property
     Public Function IntersectsWith(ByVal R As System.Drawing.RectangleF) As Boolean Implements IMonster.IntersectsWith
@@ -372,30 +372,30 @@ Public Class Vokat
 
             vs(CI) = New CustomVertex.PositionColoredTextured( _
                 0, 0, _
-                0, CType(-1, Integer), nx / 6, 0)
+                0, -1, nx / 6, 0)
             vs(CI + 1) = New CustomVertex.PositionColoredTextured( _
                 0, 2, _
-                0, CType(-1, Integer), nx / 6, 1 / 2)
+                0, -1, nx / 6, 1 / 2)
             vs(CI + 2) = New CustomVertex.PositionColoredTextured( _
                 2, 0, _
-                0, CType(-1, Integer), (nx + 1) / 6, 0)
+                0, -1, (nx + 1) / 6, 0)
             vs(CI + 3) = New CustomVertex.PositionColoredTextured( _
                 2, 2, _
-                0, CType(-1, Integer), (nx + 1) / 6, 1 / 2)
+                0, -1, (nx + 1) / 6, 1 / 2)
 
         Else
             vs(CI) = New CustomVertex.PositionColoredTextured( _
                 0, 0, _
-                0, CType(-1, Integer), nx / 6, 1 / 2)
+                0, -1, nx / 6, 1 / 2)
             vs(CI + 1) = New CustomVertex.PositionColoredTextured( _
                 0, 2, _
-                0, CType(-1, Integer), nx / 6, 1)
+                0, -1, nx / 6, 1)
             vs(CI + 2) = New CustomVertex.PositionColoredTextured( _
                 2, 0, _
-                0, CType(-1, Integer), (nx + 1) / 6, 1 / 2)
+                0, -1, (nx + 1) / 6, 1 / 2)
             vs(CI + 3) = New CustomVertex.PositionColoredTextured( _
                 2, 2, _
-                0, CType(-1, Integer), (nx + 1) / 6, 1)
+                0, -1, (nx + 1) / 6, 1)
 
         End If
     End Sub
@@ -406,7 +406,7 @@ Public Class Vokat
     End Property
     Public ReadOnly Property ID() As Integer Implements IMonster.ID
         Get
-            Return CType(38, Integer)
+            Return 38
         End Get
     End Property
     Public ReadOnly Property Position() As Microsoft.DirectX.Vector3 Implements IMonster.Position
@@ -476,57 +476,57 @@ Public Class WallStep
             If goingup Then
                 vs(CI) = New CustomVertex.PositionColoredTextured( _
                     0, 0, _
-                    0, CType(-1, Integer), nx / 6, 0)
+                    0, -1, nx / 6, 0)
                 vs(CI + 1) = New CustomVertex.PositionColoredTextured( _
                     0, 2, _
-                    0, CType(-1, Integer), nx / 6, 1 / 2)
+                    0, -1, nx / 6, 1 / 2)
                 vs(CI + 2) = New CustomVertex.PositionColoredTextured( _
                     2, 0, _
-                    0, CType(-1, Integer), (nx + 1) / 6, 0)
+                    0, -1, (nx + 1) / 6, 0)
                 vs(CI + 3) = New CustomVertex.PositionColoredTextured( _
                     2, 2, _
-                    0, CType(-1, Integer), (nx + 1) / 6, 1 / 2)
+                    0, -1, (nx + 1) / 6, 1 / 2)
             Else
                 vs(CI) = New CustomVertex.PositionColoredTextured( _
                     0, 0, _
-                    0, CType(-1, Integer), nx / 6, 1 / 2)
+                    0, -1, nx / 6, 1 / 2)
                 vs(CI + 1) = New CustomVertex.PositionColoredTextured( _
                     0, 2, _
-                    0, CType(-1, Integer), nx / 6, 1)
+                    0, -1, nx / 6, 1)
                 vs(CI + 2) = New CustomVertex.PositionColoredTextured( _
                     2, 0, _
-                    0, CType(-1, Integer), (nx + 1) / 6, 1 / 2)
+                    0, -1, (nx + 1) / 6, 1 / 2)
                 vs(CI + 3) = New CustomVertex.PositionColoredTextured( _
                     2, 2, _
-                    0, CType(-1, Integer), (nx + 1) / 6, 1)
+                    0, -1, (nx + 1) / 6, 1)
             End If
         Else
             If goingup Then
                 vs(CI) = New CustomVertex.PositionColoredTextured( _
                     0, 0, _
-                    0, CType(-1, Integer), (nx + 1) / 6, 0)
+                    0, -1, (nx + 1) / 6, 0)
                 vs(CI + 1) = New CustomVertex.PositionColoredTextured( _
                     0, 2, _
-                    0, CType(-1, Integer), (nx + 1) / 6, 1 / 2)
+                    0, -1, (nx + 1) / 6, 1 / 2)
                 vs(CI + 2) = New CustomVertex.PositionColoredTextured( _
                     2, 0, _
-                    0, CType(-1, Integer), nx / 6, 0)
+                    0, -1, nx / 6, 0)
                 vs(CI + 3) = New CustomVertex.PositionColoredTextured( _
                     2, 2, _
-                    0, CType(-1, Integer), nx / 6, 1 / 2)
+                    0, -1, nx / 6, 1 / 2)
             Else
                 vs(CI) = New CustomVertex.PositionColoredTextured( _
                     0, 0, _
-                    0, CType(-1, Integer), (nx + 1) / 6, 1 / 2)
+                    0, -1, (nx + 1) / 6, 1 / 2)
                 vs(CI + 1) = New CustomVertex.PositionColoredTextured( _
                     0, 2, _
-                    0, CType(-1, Integer), (nx + 1) / 6, 1)
+                    0, -1, (nx + 1) / 6, 1)
                 vs(CI + 2) = New CustomVertex.PositionColoredTextured( _
                     2, 0, _
-                    0, CType(-1, Integer), nx / 6, 1 / 2)
+                    0, -1, nx / 6, 1 / 2)
                 vs(CI + 3) = New CustomVertex.PositionColoredTextured( _
                     2, 2, _
-                    0, CType(-1, Integer), nx / 6, 1)
+                    0, -1, nx / 6, 1)
             End If
         End If
     End Sub
@@ -542,7 +542,7 @@ Public Class WallStep
     End Property
     Public ReadOnly Property ID() As Integer Implements IMonster.ID
         Get
-            Return CType(60, Integer)
+            Return 60
         End Get
     End Property
     Public Function IntersectsWith(ByVal R As System.Drawing.RectangleF) As Boolean Implements IMonster.IntersectsWith

@@ -116,10 +116,10 @@ Namespace Project3
         Public Sub Draw(ByRef vs As CustomVertex.PositionColoredTextured(), ByVal CI As Integer) Implements IMonster.Draw
             Dim round As Single = 1.0F
             ' &HFF00FF00 is opaque green in ARGB.
-            vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, CInt(&HFF00FF00), 0.0F, 0.0F)
-            vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2 * round, 0, CInt(&HFF00FF00), 0.0F, 1.0F)
-            vs(CI + 2) = New CustomVertex.PositionColoredTextured(2 * round, 0, 0, CInt(&HFF00FF00), 1.0F, 0.0F)
-            vs(CI + 3) = New CustomVertex.PositionColoredTextured(2 * round, 2 * round, 0, CInt(&HFF00FF00), 1.0F, 1.0F)
+            vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, &HFF00FF00, 0.0F, 0.0F)
+            vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2 * round, 0, &HFF00FF00, 0.0F, 1.0F)
+            vs(CI + 2) = New CustomVertex.PositionColoredTextured(2 * round, 0, 0, &HFF00FF00, 1.0F, 0.0F)
+            vs(CI + 3) = New CustomVertex.PositionColoredTextured(2 * round, 2 * round, 0, &HFF00FF00, 1.0F, 1.0F)
         End Sub
         Public Function Harm(ByVal Q As LevelSuite, ByVal BY As ShotTypes, ByVal ISpd As Single) As Boolean Implements IMonster.Harm
             hp -= 1
@@ -183,10 +183,10 @@ Namespace Project3
             ' a quarter of the texture wide. For example, internalcounter 30 gives cell 2, U 0.5
             ' to 0.75.
             Dim flapframe As Integer = (internalcounter \ 12) Mod 4
-            vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, CInt(&HFFFFFF00), 0.25F * flapframe, 0.0F)
-            vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2 * round, 0, CInt(&HFFFFFF00), 0.25F * flapframe, 1.0F)
-            vs(CI + 2) = New CustomVertex.PositionColoredTextured(2 * round, 0, 0, CInt(&HFFFFFF00), 0.25F * (flapframe + 1), 0.0F)
-            vs(CI + 3) = New CustomVertex.PositionColoredTextured(2 * round, 2 * round, 0, CInt(&HFFFFFF00), 0.25F * (flapframe + 1), 1.0F)
+            vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, &HFFFFFF00, 0.25F * flapframe, 0.0F)
+            vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2 * round, 0, &HFFFFFF00, 0.25F * flapframe, 1.0F)
+            vs(CI + 2) = New CustomVertex.PositionColoredTextured(2 * round, 0, 0, &HFFFFFF00, 0.25F * (flapframe + 1), 0.0F)
+            vs(CI + 3) = New CustomVertex.PositionColoredTextured(2 * round, 2 * round, 0, &HFFFFFF00, 0.25F * (flapframe + 1), 1.0F)
         End Sub
         Public Function Harm(ByVal Q As LevelSuite, ByVal BY As ShotTypes, ByVal ISpd As Single) As Boolean Implements IMonster.Harm
             hp -= 1

@@ -237,8 +237,8 @@ Public Class PhaseOne
 
             ' At 45 degrees KX = KY = 4 * 0.707, about 2.83, so the diagonal shots move at speed 4
             ' like the four axis shots.
-            KX = Math.Cos(Math.PI / 4) * CType(4, Double)
-            KY = Math.Sin(Math.PI / 4) * CType(4, Double)
+            KX = Math.Cos(Math.PI / 4) * 4
+            KY = Math.Sin(Math.PI / 4) * 4
             Q.Monsters.Add(New CustomShot(mr.X + 8, mr.Y + MYWIDTH, KX, KY, 0, 0, 20, 10, New DirectBullet(0, 0, R, 1, 600)))
             Q.Monsters.Add(New CustomShot(mr.X + 8, mr.Y + MYWIDTH, KY, -KX, 0, 0, 20, 10, New DirectBullet(0, 0, R, 1, 600)))
             Q.Monsters.Add(New CustomShot(mr.X + 8, mr.Y + MYWIDTH, -KX, -KY, 0, 0, 20, 10, New DirectBullet(0, 0, R, 1, 600)))
@@ -246,8 +246,8 @@ Public Class PhaseOne
 
             ' KX is about 3.70 and KY about 1.53. The eight sign and swap patterns below give the
             ' 22.5 and 67.5 degree lines, which makes 16 shots 22.5 degrees apart.
-            KX = Math.Cos(Math.PI / 8) * CType(4, Double)
-            KY = Math.Sin(Math.PI / 8) * CType(4, Double)
+            KX = Math.Cos(Math.PI / 8) * 4
+            KY = Math.Sin(Math.PI / 8) * 4
             Q.Monsters.Add(New CustomShot(mr.X + 8, mr.Y + MYWIDTH, KX, KY, 0, 0, 20, 10, New DirectBullet(0, 0, R, 1, 600)))
             Q.Monsters.Add(New CustomShot(mr.X + 8, mr.Y + MYWIDTH, KY, -KX, 0, 0, 20, 10, New DirectBullet(0, 0, R, 1, 600)))
             Q.Monsters.Add(New CustomShot(mr.X + 8, mr.Y + MYWIDTH, -KX, -KY, 0, 0, 20, 10, New DirectBullet(0, 0, R, 1, 600)))

@@ -545,7 +545,7 @@ Public Class DirectBullet
         ' Aims from (Xo, Yo) at R's top-left with speed Spd. From (0, 0) toward (3, 4) with Spd 6
         ' gives (3.6, 4.8). Accel stays zero.
         Dim TV, MV, DV As Vector2
-        TV = New Vector2(CSng(R.Left), CSng(R.Top))
+        TV = New Vector2(R.Left, R.Top)
         MV = New Vector2(Xo, Yo)
         DV = Vector2.Subtract(TV, MV)
         DV.Normalize()

@@ -349,7 +349,7 @@ Public Class Springalaru
 
     Public ReadOnly Property Position() As Microsoft.DirectX.Vector3 Implements IMonster.Position
         Get
-            Return New Microsoft.DirectX.Vector3(CSng(mr.X), CSng(mr.Y), 0)
+            Return New Microsoft.DirectX.Vector3(mr.X, mr.Y, 0)
         End Get
     End Property
 

@@ -70,30 +70,30 @@ Public Class SalkScorpion
                 I = (internalcounter Mod 32) \ 4
                 ' Writes exactly four vertices from CI, in the order top-left, bottom-left,
                 ' top-right, bottom-right, so vs must have room for CI+3.
-                vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, CInt(&HFFFFFFFF), 0.125F * I, 0)
-                vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, CInt(&HFFFFFFFF), 0.125F * I, 38.0F / 128)
-                vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, CInt(&HFFFFFFFF), 0.125F * (I + 1), 0)
-                vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, CInt(&HFFFFFFFF), 0.125F * (I + 1), 38 / 128.0F)
+                vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, &HFFFFFFFF, 0.125F * I, 0)
+                vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, &HFFFFFFFF, 0.125F * I, 38.0F / 128)
+                vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, &HFFFFFFFF, 0.125F * (I + 1), 0)
+                vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, &HFFFFFFFF, 0.125F * (I + 1), 38 / 128.0F)
             Case SalkStates.Falling
                 ' Falling uses a single still frame, the fifth 0.125-wide column.
-                vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, CInt(&HFFFFFFFF), 0.5F, 0)
-                vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, CInt(&HFFFFFFFF), 0.5F, 38 / 128.0F)
-                vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, CInt(&HFFFFFFFF), 5 / 8.0F, 0)
-                vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, CInt(&HFFFFFFFF), 5 / 8.0F, 38 / 128.0F)
+                vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, &HFFFFFFFF, 0.5F, 0)
+                vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, &HFFFFFFFF, 0.5F, 38 / 128.0F)
+                vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, &HFFFFFFFF, 5 / 8.0F, 0)
+                vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, &HFFFFFFFF, 5 / 8.0F, 38 / 128.0F)
             Case SalkStates.Deploying
                 I = internalcounter \ 4
-                vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, CInt(&HFFFFFFFF), 0.125F * I, 38 / 128.0F)
-                vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, CInt(&HFFFFFFFF), 0.125F * I, 76 / 128.0F)
-                vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, CInt(&HFFFFFFFF), 0.125F * (I + 1), 38 / 128.0F)
-                vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, CInt(&HFFFFFFFF), 0.125F * (I + 1), 76 / 128.0F)
+                vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, &HFFFFFFFF, 0.125F * I, 38 / 128.0F)
+                vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, &HFFFFFFFF, 0.125F * I, 76 / 128.0F)
+                vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, &HFFFFFFFF, 0.125F * (I + 1), 38 / 128.0F)
+                vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, &HFFFFFFFF, 0.125F * (I + 1), 76 / 128.0F)
             Case SalkStates.Initializing
                 ' Same 0..4 range as Deploying. This row spans 76..98, which is 22 texels,
                 ' matching LANDHEIGHT.
                 I = internalcounter \ 4
-                vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, CInt(&HFFFFFFFF), 0.15625F * I, 76 / 128.0F)
-                vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, CInt(&HFFFFFFFF), 0.15625F * I, 98 / 128.0F)
-                vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, CInt(&HFFFFFFFF), 0.15625F * (I + 1), 76 / 128.0F)
-                vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, CInt(&HFFFFFFFF), 0.15625F * (I + 1), 98 / 128.0F)
+                vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, &HFFFFFFFF, 0.15625F * I, 76 / 128.0F)
+                vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, &HFFFFFFFF, 0.15625F * I, 98 / 128.0F)
+                vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, &HFFFFFFFF, 0.15625F * (I + 1), 76 / 128.0F)
+                vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, &HFFFFFFFF, 0.15625F * (I + 1), 98 / 128.0F)
             Case SalkStates.Walking
                 If goingleft Then
                     ' \ binds tighter than Mod, so this is (counter \ 2) Mod 2. The frame flips
@@ -102,10 +102,10 @@ Public Class SalkScorpion
                 Else
                     I = 2 + internalcounter \ 2 Mod 2
                 End If
-                vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, CInt(&HFFFFFFFF), 0.15625F * I, 98.0F / 128)
-                vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, CInt(&HFFFFFFFF), 0.15625F * I, 120 / 128.0F)
-                vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, CInt(&HFFFFFFFF), 0.15625F * (I + 1), 98 / 128.0F)
-                vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, CInt(&HFFFFFFFF), 0.15625F * (I + 1), 120 / 128.0F)
+                vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, &HFFFFFFFF, 0.15625F * I, 98.0F / 128)
+                vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, &HFFFFFFFF, 0.15625F * I, 120 / 128.0F)
+                vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, &HFFFFFFFF, 0.15625F * (I + 1), 98 / 128.0F)
+                vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, &HFFFFFFFF, 0.15625F * (I + 1), 120 / 128.0F)
         End Select
     End Sub
 

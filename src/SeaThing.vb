@@ -45,30 +45,30 @@ Public Class FoulBeast
         ' Each phase picks one quarter-size cell of the texture. Idle uses the bottom row, third
         ' column.
         If Me.deploying = False And Me.charging = False Then
-            vs(CI) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(0, 0, 0, CInt(&HFFFFFFFF), 1 / 2, 3 / 4)
-            vs(CI + 1) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(0, 2 * scale, 0, CInt(&HFFFFFFFF), 1 / 2, 1)
-            vs(CI + 2) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(2 * scale, 0, 0, CInt(&HFFFFFFFF), 3 / 4, 3 / 4)
-            vs(CI + 3) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(2 * scale, 2 * scale, 0, CInt(&HFFFFFFFF), 3 / 4, 1)
+            vs(CI) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(0, 0, 0, &HFFFFFFFF, 1 / 2, 3 / 4)
+            vs(CI + 1) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(0, 2 * scale, 0, &HFFFFFFFF, 1 / 2, 1)
+            vs(CI + 2) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(2 * scale, 0, 0, &HFFFFFFFF, 3 / 4, 3 / 4)
+            vs(CI + 3) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(2 * scale, 2 * scale, 0, &HFFFFFFFF, 3 / 4, 1)
         ElseIf Me.deploying = True Then
             ' The first 8 deploying ticks (counter 0 to 7) show the second column, and the rest
             ' show the first.
             If internalcounter <= 7 Then
-                vs(CI) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(0, 0, 0, CInt(&HFFFFFFFF), 1 / 4, 3 / 4)
-                vs(CI + 1) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(0, 2 * scale, 0, CInt(&HFFFFFFFF), 1 / 4, 1)
-                vs(CI + 2) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(2 * scale, 0, 0, CInt(&HFFFFFFFF), 1 / 2, 3 / 4)
-                vs(CI + 3) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(2 * scale, 2 * scale, 0, CInt(&HFFFFFFFF), 1 / 2, 1)
+                vs(CI) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(0, 0, 0, &HFFFFFFFF, 1 / 4, 3 / 4)
+                vs(CI + 1) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(0, 2 * scale, 0, &HFFFFFFFF, 1 / 4, 1)
+                vs(CI + 2) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(2 * scale, 0, 0, &HFFFFFFFF, 1 / 2, 3 / 4)
+                vs(CI + 3) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(2 * scale, 2 * scale, 0, &HFFFFFFFF, 1 / 2, 1)
             Else
-                vs(CI) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(0, 0, 0, CInt(&HFFFFFFFF), 0 / 4, 3 / 4)
-                vs(CI + 1) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(0, 2 * scale, 0, CInt(&HFFFFFFFF), 0 / 4, 1)
-                vs(CI + 2) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(2 * scale, 0, 0, CInt(&HFFFFFFFF), 1 / 4, 3 / 4)
-                vs(CI + 3) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(2 * scale, 2 * scale, 0, CInt(&HFFFFFFFF), 1 / 4, 1)
+                vs(CI) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(0, 0, 0, &HFFFFFFFF, 0 / 4, 3 / 4)
+                vs(CI + 1) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(0, 2 * scale, 0, &HFFFFFFFF, 0 / 4, 1)
+                vs(CI + 2) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(2 * scale, 0, 0, &HFFFFFFFF, 1 / 4, 3 / 4)
+                vs(CI + 3) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(2 * scale, 2 * scale, 0, &HFFFFFFFF, 1 / 4, 1)
             End If
         Else
             ' Charging uses the first column of the second row.
-            vs(CI) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(0, 0, 0, CInt(&HFFFFFFFF), 0 / 4, 1 / 4)
-            vs(CI + 1) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(0, 2 * scale, 0, CInt(&HFFFFFFFF), 0 / 4, 1 / 2)
-            vs(CI + 2) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(2 * scale, 0, 0, CInt(&HFFFFFFFF), 1 / 4, 1 / 4)
-            vs(CI + 3) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(2 * scale, 2 * scale, 0, CInt(&HFFFFFFFF), 1 / 4, 1 / 2)
+            vs(CI) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(0, 0, 0, &HFFFFFFFF, 0 / 4, 1 / 4)
+            vs(CI + 1) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(0, 2 * scale, 0, &HFFFFFFFF, 0 / 4, 1 / 2)
+            vs(CI + 2) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(2 * scale, 0, 0, &HFFFFFFFF, 1 / 4, 1 / 4)
+            vs(CI + 3) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(2 * scale, 2 * scale, 0, &HFFFFFFFF, 1 / 4, 1 / 2)
         End If
     End Sub
 
@@ -224,17 +224,17 @@ Public Class SeaGatelle
             ' Each frame lasts 4 ticks, so the four-frame cycle repeats every 16 ticks.
             Dim f As Integer = (internalcounter \ 4) Mod 4 '0,1,2,3
 
-            vs(CI) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(0, 0, 0, CInt(&HFFFFFFFF), 1 / 4 * f, 0)
-            vs(CI + 1) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(0, 2 * scale, 0, CInt(&HFFFFFFFF), 1 / 4 * f, 1)
-            vs(CI + 2) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(2 * scale, 0, 0, CInt(&HFFFFFFFF), 1 / 4 * (f + 1), 0)
-            vs(CI + 3) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(2 * scale, 2 * scale, 0, CInt(&HFFFFFFFF), 1 / 4 * (f + 1), 1)
+            vs(CI) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(0, 0, 0, &HFFFFFFFF, 1 / 4 * f, 0)
+            vs(CI + 1) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(0, 2 * scale, 0, &HFFFFFFFF, 1 / 4 * f, 1)
+            vs(CI + 2) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(2 * scale, 0, 0, &HFFFFFFFF, 1 / 4 * (f + 1), 0)
+            vs(CI + 3) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(2 * scale, 2 * scale, 0, &HFFFFFFFF, 1 / 4 * (f + 1), 1)
         Else
             ' Facing right swaps the left and right u values, which mirrors the same frame.
             Dim f As Integer = (internalcounter \ 4) Mod 4 '0,1,2,3
-            vs(CI) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(0, 0, 0, CInt(&HFFFFFFFF), 1 / 4 * (f + 1), 0)
-            vs(CI + 1) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(0, 2 * scale, 0, CInt(&HFFFFFFFF), 1 / 4 * (f + 1), 1)
-            vs(CI + 2) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(2 * scale, 0, 0, CInt(&HFFFFFFFF), 1 / 4 * f, 0)
-            vs(CI + 3) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(2 * scale, 2 * scale, 0, CInt(&HFFFFFFFF), 1 / 4 * f, 1)
+            vs(CI) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(0, 0, 0, &HFFFFFFFF, 1 / 4 * (f + 1), 0)
+            vs(CI + 1) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(0, 2 * scale, 0, &HFFFFFFFF, 1 / 4 * (f + 1), 1)
+            vs(CI + 2) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(2 * scale, 0, 0, &HFFFFFFFF, 1 / 4 * f, 0)
+            vs(CI + 3) = New Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured(2 * scale, 2 * scale, 0, &HFFFFFFFF, 1 / 4 * f, 1)
         End If
     End Sub
 
