@@ -46,7 +46,7 @@ Partial Public Class Form1
 
         Dim mystr As String
 
-        Dim tempstr As Integer
+        Dim charCode As Integer
 
         Dim vaix, vaiy As Integer
 
@@ -120,12 +120,12 @@ Partial Public Class Form1
             ' Convert.ToInt32 of a Char gives its UTF-16 code, and that code picks a cell in a
             ' glyph atlas of 16 columns by 8 rows. Only codes 0 to 127 fall inside that grid.
             ' Codes of 128 and up give a V coordinate of 1.0 or more.
-            tempstr = Convert.ToInt32(mystr.Chars(counter))
+            charCode = Convert.ToInt32(mystr.Chars(counter))
             ' The row is code \ 16 and the column is code Mod 16, so vaix holds the row and vaiy
             ' the column. For "A" (65) that is row 4, column 1, which gives U = 1/16 = 0.0625 and
             ' V = 4/8 = 0.5.
-            vaix = tempstr \ 16
-            vaiy = tempstr Mod 16
+            vaix = charCode \ 16
+            vaiy = charCode Mod 16
 
 
             ' Each glyph is a 16 by 16 pixel quad at x = REALFRAMEDIVCONST + 16 * counter, so
@@ -175,9 +175,9 @@ Partial Public Class Form1
 
         For counter = 0 To (mystr.Length - 1)
 
-            tempstr = Convert.ToInt32(mystr.Chars(counter))
-            vaix = tempstr \ 16
-            vaiy = tempstr Mod 16
+            charCode = Convert.ToInt32(mystr.Chars(counter))
+            vaix = charCode \ 16
+            vaiy = charCode Mod 16
             ' Row k spans baloon_y2 + 16 * k to baloon_y2 + 16 * (k + 1), and this is row 1. With
             ' a 600 pixel tall form, baloon_y2 is 300 and this row spans 316 to 332.
             vrtxs(vtxbndx + 6 * counter) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * counter, baloon_y2 + l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color, vaiy / 16.0F, (vaix / 8.0F))
@@ -215,9 +215,9 @@ Partial Public Class Form1
 
         For counter = 0 To (mystr.Length - 1)
 
-            tempstr = Convert.ToInt32(mystr.Chars(counter))
-            vaix = tempstr \ 16
-            vaiy = tempstr Mod 16
+            charCode = Convert.ToInt32(mystr.Chars(counter))
+            vaix = charCode \ 16
+            vaiy = charCode Mod 16
             vrtxs(vtxbndx + 6 * counter) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * counter, baloon_y2 + 2.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color, vaiy / 16.0F, (vaix / 8.0F))
             vrtxs(vtxbndx + 6 * counter + 1) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * counter, baloon_y2 + 3.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color_bottom, vaiy / 16.0F, (vaix / 8.0F) + l_TextureDimensionIncrementText)
             vrtxs(vtxbndx + 6 * counter + 2) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * (counter + 1), baloon_y2 + 2.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color, vaiy / 16.0F + l_TextureDimensionIncrementTextSpacing, (vaix / 8.0F))
@@ -251,9 +251,9 @@ Partial Public Class Form1
 
         For counter = 0 To (mystr.Length - 1)
 
-            tempstr = Convert.ToInt32(mystr.Chars(counter))
-            vaix = tempstr \ 16
-            vaiy = tempstr Mod 16
+            charCode = Convert.ToInt32(mystr.Chars(counter))
+            vaix = charCode \ 16
+            vaiy = charCode Mod 16
             vrtxs(vtxbndx + 6 * counter) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * counter, baloon_y2 + 3.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color, vaiy / 16.0F, (vaix / 8.0F))
             vrtxs(vtxbndx + 6 * counter + 1) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * counter, baloon_y2 + 4.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color_bottom, vaiy / 16.0F, (vaix / 8.0F) + l_TextureDimensionIncrementText)
             vrtxs(vtxbndx + 6 * counter + 2) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * (counter + 1), baloon_y2 + 3.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color, vaiy / 16.0F + l_TextureDimensionIncrementTextSpacing, (vaix / 8.0F))
@@ -286,9 +286,9 @@ Partial Public Class Form1
 
         For counter = 0 To (mystr.Length - 1)
 
-            tempstr = Convert.ToInt32(mystr.Chars(counter))
-            vaix = tempstr \ 16
-            vaiy = tempstr Mod 16
+            charCode = Convert.ToInt32(mystr.Chars(counter))
+            vaix = charCode \ 16
+            vaiy = charCode Mod 16
             vrtxs(vtxbndx + 6 * counter) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * counter, baloon_y2 + 4.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color, vaiy / 16.0F, (vaix / 8.0F))
             vrtxs(vtxbndx + 6 * counter + 1) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * counter, baloon_y2 + 5.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color_bottom, vaiy / 16.0F, (vaix / 8.0F) + l_TextureDimensionIncrementText)
             vrtxs(vtxbndx + 6 * counter + 2) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * (counter + 1), baloon_y2 + 4.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color, vaiy / 16.0F + l_TextureDimensionIncrementTextSpacing, (vaix / 8.0F))
@@ -323,9 +323,9 @@ Partial Public Class Form1
 
         For counter = 0 To (mystr.Length - 1)
 
-            tempstr = Convert.ToInt32(mystr.Chars(counter))
-            vaix = tempstr \ 16
-            vaiy = tempstr Mod 16
+            charCode = Convert.ToInt32(mystr.Chars(counter))
+            vaix = charCode \ 16
+            vaiy = charCode Mod 16
             vrtxs(vtxbndx + 6 * counter) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * counter, baloon_y2 + 5.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color, vaiy / 16.0F, (vaix / 8.0F))
             vrtxs(vtxbndx + 6 * counter + 1) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * counter, baloon_y2 + 6.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color_bottom, vaiy / 16.0F, (vaix / 8.0F) + l_TextureDimensionIncrementText)
             vrtxs(vtxbndx + 6 * counter + 2) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * (counter + 1), baloon_y2 + 5.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color, vaiy / 16.0F + l_TextureDimensionIncrementTextSpacing, (vaix / 8.0F))
@@ -358,9 +358,9 @@ Partial Public Class Form1
 
         For counter = 0 To (mystr.Length - 1)
 
-            tempstr = Convert.ToInt32(mystr.Chars(counter))
-            vaix = tempstr \ 16
-            vaiy = tempstr Mod 16
+            charCode = Convert.ToInt32(mystr.Chars(counter))
+            vaix = charCode \ 16
+            vaiy = charCode Mod 16
             vrtxs(vtxbndx + 6 * counter) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * counter, baloon_y2 + 6.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color, vaiy / 16.0F, (vaix / 8.0F))
             vrtxs(vtxbndx + 6 * counter + 1) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * counter, baloon_y2 + 7.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color_bottom, vaiy / 16.0F, (vaix / 8.0F) + l_TextureDimensionIncrementText)
             vrtxs(vtxbndx + 6 * counter + 2) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * (counter + 1), baloon_y2 + 6.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color, vaiy / 16.0F + l_TextureDimensionIncrementTextSpacing, (vaix / 8.0F))
@@ -394,9 +394,9 @@ Partial Public Class Form1
 
         For counter = 0 To (mystr.Length - 1)
 
-            tempstr = Convert.ToInt32(mystr.Chars(counter))
-            vaix = tempstr \ 16
-            vaiy = tempstr Mod 16
+            charCode = Convert.ToInt32(mystr.Chars(counter))
+            vaix = charCode \ 16
+            vaiy = charCode Mod 16
             vrtxs(vtxbndx + 6 * counter) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * counter, baloon_y2 + 7.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color, vaiy / 16.0F, (vaix / 8.0F))
             vrtxs(vtxbndx + 6 * counter + 1) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * counter, baloon_y2 + 8.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color_bottom, vaiy / 16.0F, (vaix / 8.0F) + l_TextureDimensionIncrementText)
             vrtxs(vtxbndx + 6 * counter + 2) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * (counter + 1), baloon_y2 + 7.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color, vaiy / 16.0F + l_TextureDimensionIncrementTextSpacing, (vaix / 8.0F))
@@ -430,9 +430,9 @@ Partial Public Class Form1
 
         For counter = 0 To (mystr.Length - 1)
 
-            tempstr = Convert.ToInt32(mystr.Chars(counter))
-            vaix = tempstr \ 16
-            vaiy = tempstr Mod 16
+            charCode = Convert.ToInt32(mystr.Chars(counter))
+            vaix = charCode \ 16
+            vaiy = charCode Mod 16
             vrtxs(vtxbndx + 6 * counter) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * counter, baloon_y2 + 8.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color, vaiy / 16.0F, (vaix / 8.0F))
             vrtxs(vtxbndx + 6 * counter + 1) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * counter, baloon_y2 + 9.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color_bottom, vaiy / 16.0F, (vaix / 8.0F) + l_TextureDimensionIncrementText)
             vrtxs(vtxbndx + 6 * counter + 2) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * (counter + 1), baloon_y2 + 8.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color, vaiy / 16.0F + l_TextureDimensionIncrementTextSpacing, (vaix / 8.0F))
@@ -469,9 +469,9 @@ Partial Public Class Form1
 
         For counter = 0 To (mystr.Length - 1)
 
-            tempstr = Convert.ToInt32(mystr.Chars(counter))
-            vaix = tempstr \ 16
-            vaiy = tempstr Mod 16
+            charCode = Convert.ToInt32(mystr.Chars(counter))
+            vaix = charCode \ 16
+            vaiy = charCode Mod 16
             vrtxs(vtxbndx + 6 * counter) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * counter, baloon_y2 + 9.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color, vaiy / 16.0F, (vaix / 8.0F))
             ' This row's bottom edge and the next row's top edge both use ICECLOSENESS, so the two
             ' rows stay joined whatever its value.
@@ -506,9 +506,9 @@ Partial Public Class Form1
 
         For counter = 0 To (mystr.Length - 1)
 
-            tempstr = Convert.ToInt32(mystr.Chars(counter))
-            vaix = tempstr \ 16
-            vaiy = tempstr Mod 16
+            charCode = Convert.ToInt32(mystr.Chars(counter))
+            vaix = charCode \ 16
+            vaiy = charCode Mod 16
             vrtxs(vtxbndx + 6 * counter) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * counter, baloon_y2 + ICECLOSENESS * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color, vaiy / 16.0F, (vaix / 8.0F))
             vrtxs(vtxbndx + 6 * counter + 1) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * counter, baloon_y2 + 11.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color_bottom, vaiy / 16.0F, (vaix / 8.0F) + l_TextureDimensionIncrementText)
             vrtxs(vtxbndx + 6 * counter + 2) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * (counter + 1), baloon_y2 + ICECLOSENESS * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color, vaiy / 16.0F + l_TextureDimensionIncrementTextSpacing, (vaix / 8.0F))
@@ -542,9 +542,9 @@ Partial Public Class Form1
 
         For counter = 0 To (mystr.Length - 1)
 
-            tempstr = Convert.ToInt32(mystr.Chars(counter))
-            vaix = tempstr \ 16
-            vaiy = tempstr Mod 16
+            charCode = Convert.ToInt32(mystr.Chars(counter))
+            vaix = charCode \ 16
+            vaiy = charCode Mod 16
             vrtxs(vtxbndx + 6 * counter) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * counter, baloon_y2 + 11.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color, vaiy / 16.0F, (vaix / 8.0F))
             vrtxs(vtxbndx + 6 * counter + 1) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * counter, baloon_y2 + 12.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color_bottom, vaiy / 16.0F, (vaix / 8.0F) + l_TextureDimensionIncrementText)
             vrtxs(vtxbndx + 6 * counter + 2) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * (counter + 1), baloon_y2 + 11.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color, vaiy / 16.0F + l_TextureDimensionIncrementTextSpacing, (vaix / 8.0F))
@@ -577,9 +577,9 @@ Partial Public Class Form1
 
         For counter = 0 To (mystr.Length - 1)
 
-            tempstr = Convert.ToInt32(mystr.Chars(counter))
-            vaix = tempstr \ 16
-            vaiy = tempstr Mod 16
+            charCode = Convert.ToInt32(mystr.Chars(counter))
+            vaix = charCode \ 16
+            vaiy = charCode Mod 16
             vrtxs(vtxbndx + 6 * counter) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * counter, baloon_y2 + 12.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color, vaiy / 16.0F, (vaix / 8.0F))
             vrtxs(vtxbndx + 6 * counter + 1) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * counter, baloon_y2 + 13.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color_bottom, vaiy / 16.0F, (vaix / 8.0F) + l_TextureDimensionIncrementText)
             vrtxs(vtxbndx + 6 * counter + 2) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * (counter + 1), baloon_y2 + 12.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color, vaiy / 16.0F + l_TextureDimensionIncrementTextSpacing, (vaix / 8.0F))
@@ -615,9 +615,9 @@ Partial Public Class Form1
 
         For counter = 0 To (mystr.Length - 1)
 
-            tempstr = Convert.ToInt32(mystr.Chars(counter))
-            vaix = tempstr \ 16
-            vaiy = tempstr Mod 16
+            charCode = Convert.ToInt32(mystr.Chars(counter))
+            vaix = charCode \ 16
+            vaiy = charCode Mod 16
             vrtxs(vtxbndx + 6 * counter) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * counter, baloon_y2 + 13.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color, vaiy / 16.0F, (vaix / 8.0F))
             vrtxs(vtxbndx + 6 * counter + 1) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * counter, baloon_y2 + 14.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color_bottom, vaiy / 16.0F, (vaix / 8.0F) + l_TextureDimensionIncrementText)
             vrtxs(vtxbndx + 6 * counter + 2) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * (counter + 1), baloon_y2 + 13.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color, vaiy / 16.0F + l_TextureDimensionIncrementTextSpacing, (vaix / 8.0F))
@@ -651,9 +651,9 @@ Partial Public Class Form1
 
         For counter = 0 To (mystr.Length - 1)
 
-            tempstr = Convert.ToInt32(mystr.Chars(counter))
-            vaix = tempstr \ 16
-            vaiy = tempstr Mod 16
+            charCode = Convert.ToInt32(mystr.Chars(counter))
+            vaix = charCode \ 16
+            vaiy = charCode Mod 16
             ' This last row, row 14, ends at baloon_y2 + 15 * 16 = baloon_y2 + 240. For a 600
             ' pixel form that is 540.
             vrtxs(vtxbndx + 6 * counter) = New Microsoft.DirectX.Direct3D.CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + l_TextureDimensionIncrementNoText * counter, baloon_y2 + 14.0! * l_TextureDimensionIncrementNoText, 0.0F, 1.0F, color, vaiy / 16.0F, (vaix / 8.0F))

@@ -320,9 +320,9 @@ Partial Public Class Form1
             ElseIf monstertype = 41 Then ' A Canonical
                 Q.Monsters.Add(New Canonical(br.ReadInt32, br.ReadInt32, br.ReadBoolean, br.ReadInt32))
             ElseIf monstertype = 42 Then ' A walldude
-                Dim QQQQQt As PointF
-                QQQQQt.X = br.ReadInt32 : QQQQQt.Y = br.ReadInt32
-                Q.Monsters.Add(New WallStep(QQQQQt.X, QQQQQt.Y, br.ReadBoolean, br.ReadInt32))
+                Dim wallStepPt As PointF
+                wallStepPt.X = br.ReadInt32 : wallStepPt.Y = br.ReadInt32
+                Q.Monsters.Add(New WallStep(wallStepPt.X, wallStepPt.Y, br.ReadBoolean, br.ReadInt32))
             ElseIf monstertype = 43 Then ' A Spikestrip
                 Q.Monsters.Add(New Spikestrip(RectangleF.FromLTRB(br.ReadInt32, br.ReadInt32, br.ReadInt32, br.ReadInt32)))
             ElseIf monstertype = 44 Then ' A Darkfly
@@ -361,16 +361,16 @@ Partial Public Class Form1
             ElseIf monstertype = GROUNDVTXCOUNT Then ' A summonerfly
                 Q.Monsters.Add(New SummonerFly(br.ReadInt32, br.ReadInt32))
             ElseIf monstertype = 61 Then ' A lotsa Ups.
-                Dim QQQft As PointF
-                QQQft.X = br.ReadInt32 : QQQft.Y = br.ReadInt32
-                Q.Monsters.Add(New Upsilon(QQQft.X, QQQft.Y))
+                Dim upsilonPt As PointF
+                upsilonPt.X = br.ReadInt32 : upsilonPt.Y = br.ReadInt32
+                Q.Monsters.Add(New Upsilon(upsilonPt.X, upsilonPt.Y))
                 ' Five more Upsilons share the same X, each 50 units higher; a Y of 400 gives 400,
                 ' 350, 300, 250, 200 and 150.
-                Q.Monsters.Add(New Upsilon(QQQft.X, QQQft.Y - 50))
-                Q.Monsters.Add(New Upsilon(QQQft.X, QQQft.Y - 100))
-                Q.Monsters.Add(New Upsilon(QQQft.X, QQQft.Y - 150))
-                Q.Monsters.Add(New Upsilon(QQQft.X, QQQft.Y - 200))
-                Q.Monsters.Add(New Upsilon(QQQft.X, QQQft.Y - 250))
+                Q.Monsters.Add(New Upsilon(upsilonPt.X, upsilonPt.Y - 50))
+                Q.Monsters.Add(New Upsilon(upsilonPt.X, upsilonPt.Y - 100))
+                Q.Monsters.Add(New Upsilon(upsilonPt.X, upsilonPt.Y - 150))
+                Q.Monsters.Add(New Upsilon(upsilonPt.X, upsilonPt.Y - 200))
+                Q.Monsters.Add(New Upsilon(upsilonPt.X, upsilonPt.Y - 250))
             ElseIf monstertype = 62 Then ' A sunsaw
                 Q.Monsters.Add(New Sunsaws(br.ReadInt32, br.ReadInt32))
             ElseIf monstertype = 63 Then ' A StrafisTrack
@@ -393,15 +393,13 @@ Partial Public Class Form1
             ElseIf monstertype = 67 Then ' A Faruno
                 Q.Monsters.Add(New Faruno(RectangleF.FromLTRB(br.ReadInt32, br.ReadInt32, br.ReadInt32, br.ReadInt32), br.ReadInt32, br.ReadBoolean, Ri))
             ElseIf monstertype = 68 Then ' A foulbeast
-                Dim QQQ As New Point
-                Dim tenttg As FoulBeastTentacle
-                Dim fb As FoulBeast
-                QQQ.X = br.ReadInt32 : QQQ.Y = br.ReadInt32
+                Dim beastPt As New Point
+                Dim tentacle As FoulBeastTentacle
+                beastPt.X = br.ReadInt32 : beastPt.Y = br.ReadInt32
                 ' The tentacle is built first because FoulBeast takes it. Both are added, beast
                 ' before tentacle.
-                tenttg = New FoulBeastTentacle(QQQ.X, QQQ.Y)
-                fb = New FoulBeast(QQQ.X, QQQ.Y, tenttg)
-                Q.Monsters.Add(fb) : Q.Monsters.Add(tenttg)
+                tentacle = New FoulBeastTentacle(beastPt.X, beastPt.Y)
+                Q.Monsters.Add(New FoulBeast(beastPt.X, beastPt.Y, tentacle)) : Q.Monsters.Add(tentacle)
             ElseIf monstertype = 69 Then ' A cannone
                 Q.Monsters.Add(New Cannone(RectangleF.FromLTRB(br.ReadInt32, br.ReadInt32, br.ReadInt32, br.ReadInt32), br.ReadInt32))
             ElseIf monstertype = 70 Then ' A Darkstep

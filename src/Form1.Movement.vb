@@ -8,7 +8,7 @@ Imports System.Drawing.Imaging
 Namespace Project3
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
-    Private c As Boolean
+    Private MobileHeadBump As Boolean
 
     Sub Movement()
         'Below area is the Simplified Movement, Used when static.
@@ -160,7 +160,7 @@ Partial Public Class Form1
             If Not (Lft AndAlso Rght) Then Player.AnimCycler = (Player.AnimCycler + 1) Mod 4
         End If
 
-        Dim seed2 As Single
+        Dim RideDy As Single
         If Up Then
             If Player.IsClimbing Then
                 Player.Loc.Offset(0, -2)
@@ -243,18 +243,18 @@ Partial Public Class Form1
                 Player.Loc.Y += -4
             End If
         End If
-        Dim Seed As Single
+        Dim RideDx As Single
         ' While riding a mobile wall, the ground ends shift with it, so the walk-off test at
-        ' 263/278 follows the wall. The side check in the direction of motion runs first. seed2
+        ' 263/278 follows the wall. The side check in the direction of motion runs first. RideDy
         ' keeps dY for the vertical ride below.
         If MobileIndex >= 0 Then
             MobileWall = Q.Mobilewalls(MobileIndex)
             Player.LeftEnd += MobileWall.dX
             Player.RightEnd += MobileWall.dX
             Player.Loc.Offset(MobileWall.dX, 0)
-            Seed = MobileWall.dX
-            seed2 = MobileWall.dY
-            If Seed > 0 Then
+            RideDx = MobileWall.dX
+            RideDy = MobileWall.dY
+            If RideDx > 0 Then
                 RightMovementChecks()
                 LeftMovementChecks()
             Else
@@ -266,10 +266,10 @@ Partial Public Class Form1
         If KonveyIndex >= 0 Then
             Datablk = Q.Conveyors(KonveyIndex)
             Player.Loc.Offset(Datablk.Data, 0)
-            Seed = Datablk.Data
-            If Seed < 0 Then
+            RideDx = Datablk.Data
+            If RideDx < 0 Then
                 LeftMovementChecks()
-            ElseIf Seed > 0 Then
+            ElseIf RideDx > 0 Then
                 RightMovementChecks()
             End If
         End If
@@ -324,10 +324,10 @@ Partial Public Class Form1
         ' into a static wall crushes the player. Being carried down onto one lands there and
         ' clears every ride index.
         If MobileIndex >= 0 Then
-            Player.Loc.Offset(0, seed2)
+            Player.Loc.Offset(0, RideDy)
             For Each Wall In Q.Walls
                 If Player.Loc.IntersectsWith(Wall) Then
-                    If seed2 < 0 Then
+                    If RideDy < 0 Then
                         Player.HP = 0
                     Else
                         Player.IsJumping = False
@@ -346,9 +346,9 @@ Partial Public Class Form1
                 MobileWall2 = Q.Mobilewalls(y)
                 ' Walls moving down faster than the ridden wall kill the player if they overlap
                 ' after moving, unless it is the ridden wall itself. The ridden wall has dY equal
-                ' to seed2, so it takes the Else branch and snaps the player's feet back onto its
+                ' to RideDy, so it takes the Else branch and snaps the player's feet back onto its
                 ' top each frame.
-                If MobileWall2.dY > seed2 Then
+                If MobileWall2.dY > RideDy Then
                     MobileWall2.MoveVertical()
                     If Player.Loc.IntersectsWith(MobileWall2.Loc) Then
                         If y <> MobileIndex Then
@@ -540,7 +540,7 @@ Partial Public Class Form1
                     Player.OnIce = False
                     Player.HorizontVeloc = 0
                     Player.Loc.Offset(0, JumpHurdle.IncValue.Top - Player.Loc.Bottom)
-                    If c Then Player.HP = 0
+                    If MobileHeadBump Then Player.HP = 0
                 ElseIf JumpHurdle.RetState = SuiteReturnType.HeadBanger Then
                     Player.Loc.Offset(0, JumpHurdle.IncValue.Bottom - Player.Loc.Top)
                     Player.Veloc = 0
@@ -567,7 +567,7 @@ Partial Public Class Form1
                     Player.OnIce = False
                     Player.HorizontVeloc = 0
                     Player.Loc.Offset(0, JumpHurdle.IncValue.Top - Player.Loc.Bottom)
-                    If c Then Player.HP = 0
+                    If MobileHeadBump Then Player.HP = 0
                 ElseIf JumpHurdle.RetState = SuiteReturnType.HeadBanger Then
                     Player.Loc.Offset(0, JumpHurdle.IncValue.Bottom - Player.Loc.Top)
                     Player.Veloc = 0
@@ -594,7 +594,7 @@ Partial Public Class Form1
                     Player.OnIce = False
                     Player.HorizontVeloc = 0
                     Player.Loc.Offset(0, JumpHurdle.IncValue.Top - Player.Loc.Bottom)
-                    If c Then Player.HP = 0
+                    If MobileHeadBump Then Player.HP = 0
                 ElseIf JumpHurdle.RetState = SuiteReturnType.HeadBanger Then
                     Player.Loc.Offset(0, JumpHurdle.IncValue.Bottom - Player.Loc.Top)
                     Player.Veloc = 0
@@ -621,7 +621,7 @@ Partial Public Class Form1
                     Player.OnIce = False
                     Player.HorizontVeloc = 0
                     Player.Loc.Offset(0, JumpHurdle.IncValue.Top - Player.Loc.Bottom)
-                    If c Then Player.HP = 0
+                    If MobileHeadBump Then Player.HP = 0
                 ElseIf JumpHurdle.RetState = SuiteReturnType.HeadBanger Then
                     Player.Loc.Offset(0, JumpHurdle.IncValue.Bottom - Player.Loc.Top)
                     Player.Veloc = 0
@@ -649,7 +649,7 @@ Partial Public Class Form1
                     Player.OnIce = False
                     Player.HorizontVeloc = 0
                     Player.Loc.Offset(0, JumpHurdle.IncValue.Top - Player.Loc.Bottom)
-                    If c Then Player.HP = 0
+                    If MobileHeadBump Then Player.HP = 0
                 ElseIf JumpHurdle.RetState = SuiteReturnType.HeadBanger Then
                     Player.Loc.Offset(0, JumpHurdle.IncValue.Bottom - Player.Loc.Top)
                     Player.Veloc = 0
@@ -676,7 +676,7 @@ Partial Public Class Form1
                     Player.OnIce = False
                     Player.HorizontVeloc = 0
                     Player.Loc.Offset(0, JumpHurdle.IncValue.Top - Player.Loc.Bottom)
-                    If c Then Player.HP = 0
+                    If MobileHeadBump Then Player.HP = 0
                 ElseIf JumpHurdle.RetState = SuiteReturnType.HeadBanger Then
                     Player.Loc.Offset(0, JumpHurdle.IncValue.Bottom - Player.Loc.Top)
                     Player.Veloc = 0
@@ -727,7 +727,7 @@ Partial Public Class Form1
                         ' This remembers the glass under the feet, so a shot that shatters it
                         ' later (1076) drops the player.
                         BreakGlassIndex = Q.Glasses.IndexOf(JumpHurdle.IncValue)
-                        If c Then Player.HP = 0
+                        If MobileHeadBump Then Player.HP = 0
                     End If
                 ElseIf JumpHurdle.RetState = SuiteReturnType.HeadBanger Then
                     Player.Loc.Offset(0, JumpHurdle.IncValue.Bottom - Player.Loc.Top)
@@ -738,11 +738,11 @@ Partial Public Class Form1
 
             Player.Loc.X = Convert.ToSingle(Round(Player.Loc.Left * 1000, 0)) / 1000
             Player.Loc.Y = Convert.ToSingle(Round(Player.Loc.Top * 1000, 0)) / 1000
-            ' c is cleared here, just before the mobile wall check, and only a head bump at 705
+            ' MobileHeadBump is cleared here, just before the mobile wall check, and only a head bump at 705
             ' sets it again. The static wall checks above therefore see the value from the
             ' previous frame: landing on one of them right after a mobile wall head bump kills the
             ' player.
-            c = False 'Exception for Grounded Mobilewall
+            MobileHeadBump = False 'Exception for Grounded Mobilewall
             JumpHurdle = LevelSuite.MobileWallJump(Q, Player.Loc, Player.Veloc, LandedOnTrap)
             If JumpHurdle.RetState > 0 Then
                 If JumpHurdle.RetState = SuiteReturnType.Crush Then
@@ -781,7 +781,7 @@ Partial Public Class Form1
                     If xUp Then
                         Player.HP = 0  'squish scenario
                     Else
-                        c = True          ' to disable LevelSuite.WallJump' effects (for demo level bug)
+                        MobileHeadBump = True          ' to disable LevelSuite.WallJump' effects (for demo level bug)
                     End If
                 End If
             End If
@@ -942,9 +942,9 @@ Partial Public Class Form1
             ' player inside it.
             OpSw = Q.RTDs(y)
             If RTDIndex = y Then
-                Dim MininalData As Single = OpSw.Data
+                Dim OldData As Single = OpSw.Data
                 OpSw.PowerUp(4)
-                Bbx.PlayWave(8, OpSw.Data = 500 AndAlso MininalData <> 500)
+                Bbx.PlayWave(8, OpSw.Data = 500 AndAlso OldData <> 500)
             Else
                 OpSw.Decay(LOWGRAVITY)
                 If Player.Loc.IntersectsWith(OpSw.Gate) Then
@@ -1269,8 +1269,8 @@ Partial Public Class Form1
             CusText(17) = "                    FAILURE!"
             CusText(18) = "PRESS ENTER TO RETRY OR ESC TO QUIT"
             CusLines = 19
-            ' Clearing c keeps a pending head-bump kill from carrying into the retry.
-            c = False
+            ' Clearing MobileHeadBump keeps a pending head-bump kill from carrying into the retry.
+            MobileHeadBump = False
         Else
             'Victory Conditions
             If LevelMinor = 8 Then

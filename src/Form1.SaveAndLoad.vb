@@ -148,12 +148,12 @@ Partial Public Class Form1
         Dim CC, MC As Integer
 
         'i could have just done this every time, but this works good as well
-        Dim Counter, Blah As Integer
+        Dim Counter, Col As Integer
         For z As Integer = 0 To 7
             CC = 0
             MC = 0
-            For Blah = 0 To 8
-                Counter = Blah + (9 * z)
+            For Col = 0 To 8
+                Counter = Col + (9 * z)
                 CC += CoinCount(Counter)
                 MC += MaxCoinCount(Counter)
             Next

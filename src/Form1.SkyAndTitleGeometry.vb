@@ -127,8 +127,8 @@ Partial Public Class Form1
         Dim color As Integer
         Dim i As Integer
         Dim j As Integer
-        Dim chargreen As Integer
-        Dim charblue As Integer
+        Dim charrow As Integer
+        Dim charcol As Integer
         Dim charheight As Single
         Dim charwidth As Single
         Dim charscr As Single
@@ -179,18 +179,18 @@ Partial Public Class Form1
         ' with it.
         For i = 0 To 4
             charval = key(i)
-            chargreen = charval \ 16
-            charblue = charval Mod 16
+            charrow = charval \ 16
+            charcol = charval Mod 16
             ' Glyph lookup: U is (code Mod 16)/16 and V is (code \ 16)/8, so the font texture is a
             ' 16 by 8 grid. For example "N" (78) gives column 14, row 4, so U 0.875 and V 0.5.
             ' Note that charheight scales U and charwidth scales V.
-            VertexData(6 * i + 6) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charblue * charheight, chargreen * charwidth)
+            VertexData(6 * i + 6) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charcol * charheight, charrow * charwidth)
             ' Top corners are blue and bottom corners cyan, which gives each glyph a vertical
             ' gradient.
-            VertexData(6 * i + 7) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charblue * charheight, chargreen * charwidth _
+            VertexData(6 * i + 7) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charcol * charheight, charrow * charwidth _
                 + charwidth)
-            VertexData(6 * i + 8) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charblue * charheight + charheight, chargreen * charwidth)
-            VertexData(6 * i + 9) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charblue * charheight + charheight, chargreen * charwidth + charwidth)
+            VertexData(6 * i + 8) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charcol * charheight + charheight, charrow * charwidth)
+            VertexData(6 * i + 9) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charcol * charheight + charheight, charrow * charwidth + charwidth)
             VertexData(6 * i + 10) = VertexData(6 * i + 8)
             VertexData(6 * i + 11) = VertexData(6 * i + 7)
         Next
@@ -210,14 +210,14 @@ Partial Public Class Form1
 
         For i = 0 To 4
             charval = key(i)
-            chargreen = charval \ 16
-            charblue = charval Mod 16
+            charrow = charval \ 16
+            charcol = charval Mod 16
             ' One cell lower than NEW.
-            VertexData(6 * i + 36) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe + charscr, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charblue * charheight, chargreen * charwidth)
-            VertexData(6 * i + 37) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe + charscr + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charblue * charheight, chargreen * charwidth _
+            VertexData(6 * i + 36) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe + charscr, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charcol * charheight, charrow * charwidth)
+            VertexData(6 * i + 37) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe + charscr + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charcol * charheight, charrow * charwidth _
                 + charwidth)
-            VertexData(6 * i + 38) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe + charscr, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charblue * charheight + charheight, chargreen * charwidth)
-            VertexData(6 * i + 39) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe + charscr + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charblue * charheight + charheight, chargreen * charwidth + charwidth)
+            VertexData(6 * i + 38) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe + charscr, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charcol * charheight + charheight, charrow * charwidth)
+            VertexData(6 * i + 39) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe + charscr + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charcol * charheight + charheight, charrow * charwidth + charwidth)
             VertexData(6 * i + 40) = VertexData(6 * i + 38)
             VertexData(6 * i + 41) = VertexData(6 * i + 37)
         Next
@@ -236,13 +236,13 @@ Partial Public Class Form1
         ' All eight cells are drawn here, so this entry takes 48 vertices.
         For i = 0 To 7
             charval = key(i)
-            chargreen = charval \ 16
-            charblue = charval Mod 16
-            VertexData(6 * i + 66) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe + charscr + charscr, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charblue * charheight, chargreen * charwidth)
-            VertexData(6 * i + 67) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe + charscr + charscr + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charblue * charheight, chargreen * charwidth _
+            charrow = charval \ 16
+            charcol = charval Mod 16
+            VertexData(6 * i + 66) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe + charscr + charscr, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charcol * charheight, charrow * charwidth)
+            VertexData(6 * i + 67) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe + charscr + charscr + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charcol * charheight, charrow * charwidth _
                 + charwidth)
-            VertexData(6 * i + 68) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe + charscr + charscr, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charblue * charheight + charheight, chargreen * charwidth)
-            VertexData(6 * i + 69) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe + charscr + charscr + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charblue * charheight + charheight, chargreen * charwidth + charwidth)
+            VertexData(6 * i + 68) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe + charscr + charscr, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charcol * charheight + charheight, charrow * charwidth)
+            VertexData(6 * i + 69) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe + charscr + charscr + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charcol * charheight + charheight, charrow * charwidth + charwidth)
             VertexData(6 * i + 70) = VertexData(6 * i + 68)
             VertexData(6 * i + 71) = VertexData(6 * i + 67)
 
@@ -260,14 +260,14 @@ Partial Public Class Form1
 
         For i = 0 To 4
             charval = key(i)
-            chargreen = charval \ 16
-            charblue = charval Mod 16
+            charrow = charval \ 16
+            charcol = charval Mod 16
             ' Three cells below the NEW row.
-            VertexData(6 * i + 114) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe + charscr + charscr + charscr, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charblue * charheight, chargreen * charwidth)
-            VertexData(6 * i + 115) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe + charscr + charscr + charscr + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charblue * charheight, chargreen * charwidth _
+            VertexData(6 * i + 114) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe + charscr + charscr + charscr, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charcol * charheight, charrow * charwidth)
+            VertexData(6 * i + 115) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe + charscr + charscr + charscr + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charcol * charheight, charrow * charwidth _
                 + charwidth)
-            VertexData(6 * i + 116) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe + charscr + charscr + charscr, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charblue * charheight + charheight, chargreen * charwidth)
-            VertexData(6 * i + 117) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe + charscr + charscr + charscr + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charblue * charheight + charheight, chargreen * charwidth + charwidth)
+            VertexData(6 * i + 116) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe + charscr + charscr + charscr, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charcol * charheight + charheight, charrow * charwidth)
+            VertexData(6 * i + 117) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe + charscr + charscr + charscr + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charcol * charheight + charheight, charrow * charwidth + charwidth)
             VertexData(6 * i + 118) = VertexData(6 * i + 116)
             VertexData(6 * i + 119) = VertexData(6 * i + 115)
 
@@ -292,8 +292,8 @@ Partial Public Class Form1
         Dim color As Integer
         Dim i As Integer
         Dim j As Integer
-        Dim chargreen As Integer
-        Dim charblue As Integer
+        Dim charrow As Integer
+        Dim charcol As Integer
         Dim charheight As Single
         Dim charwidth As Single
         Dim charscr As Single
@@ -342,13 +342,13 @@ Partial Public Class Form1
             For i = 0 To 4
 
                 charval = key(i)
-                chargreen = charval \ 16
-                charblue = charval Mod 16
-                VertexData(6 * i + 6) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charblue * charheight, chargreen * charwidth)
-                VertexData(6 * i + 7) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charblue * charheight, chargreen * charwidth _
+                charrow = charval \ 16
+                charcol = charval Mod 16
+                VertexData(6 * i + 6) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charcol * charheight, charrow * charwidth)
+                VertexData(6 * i + 7) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charcol * charheight, charrow * charwidth _
                     + charwidth)
-                VertexData(6 * i + 8) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charblue * charheight + charheight, chargreen * charwidth)
-                VertexData(6 * i + 9) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charblue * charheight + charheight, chargreen * charwidth + charwidth)
+                VertexData(6 * i + 8) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charcol * charheight + charheight, charrow * charwidth)
+                VertexData(6 * i + 9) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charcol * charheight + charheight, charrow * charwidth + charwidth)
                 VertexData(6 * i + 10) = VertexData(6 * i + 8)
                 VertexData(6 * i + 11) = VertexData(6 * i + 7)
             Next
@@ -363,13 +363,13 @@ Partial Public Class Form1
             key(4) = Asc("D")
             For i = 0 To 4
                 charval = key(i)
-                chargreen = charval \ 16
-                charblue = charval Mod 16
-                VertexData(6 * i + 6) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe + charscr, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charblue * charheight, chargreen * charwidth)
-                VertexData(6 * i + 7) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe + charscr + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charblue * charheight, chargreen * charwidth _
+                charrow = charval \ 16
+                charcol = charval Mod 16
+                VertexData(6 * i + 6) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe + charscr, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charcol * charheight, charrow * charwidth)
+                VertexData(6 * i + 7) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe + charscr + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charcol * charheight, charrow * charwidth _
                     + charwidth)
-                VertexData(6 * i + 8) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe + charscr, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charblue * charheight + charheight, chargreen * charwidth)
-                VertexData(6 * i + 9) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe + charscr + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charblue * charheight + charheight, chargreen * charwidth + charwidth)
+                VertexData(6 * i + 8) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe + charscr, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charcol * charheight + charheight, charrow * charwidth)
+                VertexData(6 * i + 9) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe + charscr + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charcol * charheight + charheight, charrow * charwidth + charwidth)
                 VertexData(6 * i + 10) = VertexData(6 * i + 8)
                 VertexData(6 * i + 11) = VertexData(6 * i + 7)
             Next
@@ -382,13 +382,13 @@ Partial Public Class Form1
             key(4) = Asc("T")
             For i = 0 To 4
                 charval = key(i)
-                chargreen = charval \ 16
-                charblue = charval Mod 16
-                VertexData(6 * i + 6) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe + charscr + charscr, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charblue * charheight, chargreen * charwidth)
-                VertexData(6 * i + 7) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe + charscr + charscr + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charblue * charheight, chargreen * charwidth _
+                charrow = charval \ 16
+                charcol = charval Mod 16
+                VertexData(6 * i + 6) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe + charscr + charscr, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charcol * charheight, charrow * charwidth)
+                VertexData(6 * i + 7) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * i, vofe + charscr + charscr + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charcol * charheight, charrow * charwidth _
                     + charwidth)
-                VertexData(6 * i + 8) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe + charscr + charscr, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charblue * charheight + charheight, chargreen * charwidth)
-                VertexData(6 * i + 9) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe + charscr + charscr + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charblue * charheight + charheight, chargreen * charwidth + charwidth)
+                VertexData(6 * i + 8) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe + charscr + charscr, 0.0F, 1.0F, D3DColor.Blue.ToArgb, charcol * charheight + charheight, charrow * charwidth)
+                VertexData(6 * i + 9) = New CustomVertex.TransformedColoredTextured(REALFRAMEDIVCONST + charscr * (i + 1), vofe + charscr + charscr + charscr, 0.0F, 1.0F, D3DColor.Cyan.ToArgb, charcol * charheight + charheight, charrow * charwidth + charwidth)
                 VertexData(6 * i + 10) = VertexData(6 * i + 8)
                 VertexData(6 * i + 11) = VertexData(6 * i + 7)
             Next

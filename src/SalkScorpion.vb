@@ -170,12 +170,12 @@ Public Class SalkScorpion
                             Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, 0, 1, 0, 0, 240))
                             Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -1, 0, 0, 0, 240))
                             Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, 0, -1, 0, 0, 240))
-                            Dim sub_S = CSng(Math.Cos(Math.PI / 4))
-                            Dim sub_C = CSng(Math.Sin(Math.PI / 4))
-                            Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, sub_S, sub_C, 0, 0, 240))
-                            Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, sub_C, -sub_S, 0, 0, 240))
-                            Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -sub_S, -sub_C, 0, 0, 240))
-                            Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -sub_C, sub_S, 0, 0, 240))
+                            Dim cos45 = CSng(Math.Cos(Math.PI / 4))
+                            Dim sin45 = CSng(Math.Sin(Math.PI / 4))
+                            Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, cos45, sin45, 0, 0, 240))
+                            Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, sin45, -cos45, 0, 0, 240))
+                            Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -cos45, -sin45, 0, 0, 240))
+                            Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -sin45, cos45, 0, 0, 240))
                         End If
                     End If
                 Next
@@ -193,12 +193,12 @@ Public Class SalkScorpion
                         Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, 0, 1, 0, 0, 240))
                         Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -1, 0, 0, 0, 240))
                         Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, 0, -1, 0, 0, 240))
-                        Dim sub_S = CSng(Math.Cos(Math.PI / 4))
-                        Dim sub_C = CSng(Math.Sin(Math.PI / 4))
-                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, sub_S, sub_C, 0, 0, 240))
-                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, sub_C, -sub_S, 0, 0, 240))
-                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -sub_S, -sub_C, 0, 0, 240))
-                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -sub_C, sub_S, 0, 0, 240))
+                        Dim cos45 = CSng(Math.Cos(Math.PI / 4))
+                        Dim sin45 = CSng(Math.Sin(Math.PI / 4))
+                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, cos45, sin45, 0, 0, 240))
+                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, sin45, -cos45, 0, 0, 240))
+                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -cos45, -sin45, 0, 0, 240))
+                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -sin45, cos45, 0, 0, 240))
                     End If
                 Next
                 For Each surface In Q.Groundwalls
@@ -213,12 +213,12 @@ Public Class SalkScorpion
                         Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, 0, 1, 0, 0, 240))
                         Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -1, 0, 0, 0, 240))
                         Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, 0, -1, 0, 0, 240))
-                        Dim sub_S = CSng(Math.Cos(Math.PI / 4))
-                        Dim sub_C = CSng(Math.Sin(Math.PI / 4))
-                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, sub_S, sub_C, 0, 0, 240))
-                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, sub_C, -sub_S, 0, 0, 240))
-                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -sub_S, -sub_C, 0, 0, 240))
-                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -sub_C, sub_S, 0, 0, 240))
+                        Dim cos45 = CSng(Math.Cos(Math.PI / 4))
+                        Dim sin45 = CSng(Math.Sin(Math.PI / 4))
+                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, cos45, sin45, 0, 0, 240))
+                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, sin45, -cos45, 0, 0, 240))
+                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -cos45, -sin45, 0, 0, 240))
+                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -sin45, cos45, 0, 0, 240))
                     End If
                 Next
                 For Each surface In Q.Extrawalls
@@ -233,12 +233,12 @@ Public Class SalkScorpion
                         Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, 0, 1, 0, 0, 240))
                         Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -1, 0, 0, 0, 240))
                         Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, 0, -1, 0, 0, 240))
-                        Dim sub_S = CSng(Math.Cos(Math.PI / 4))
-                        Dim sub_C = CSng(Math.Sin(Math.PI / 4))
-                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, sub_S, sub_C, 0, 0, 240))
-                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, sub_C, -sub_S, 0, 0, 240))
-                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -sub_S, -sub_C, 0, 0, 240))
-                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -sub_C, sub_S, 0, 0, 240))
+                        Dim cos45 = CSng(Math.Cos(Math.PI / 4))
+                        Dim sin45 = CSng(Math.Sin(Math.PI / 4))
+                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, cos45, sin45, 0, 0, 240))
+                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, sin45, -cos45, 0, 0, 240))
+                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -cos45, -sin45, 0, 0, 240))
+                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -sin45, cos45, 0, 0, 240))
                     End If
                 Next
                 For Each surface In Q.EyeBeams
@@ -253,12 +253,12 @@ Public Class SalkScorpion
                         Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, 0, 1, 0, 0, 240))
                         Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -1, 0, 0, 0, 240))
                         Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, 0, -1, 0, 0, 240))
-                        Dim sub_S = CSng(Math.Cos(Math.PI / 4))
-                        Dim sub_C = CSng(Math.Sin(Math.PI / 4))
-                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, sub_S, sub_C, 0, 0, 240))
-                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, sub_C, -sub_S, 0, 0, 240))
-                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -sub_S, -sub_C, 0, 0, 240))
-                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -sub_C, sub_S, 0, 0, 240))
+                        Dim cos45 = CSng(Math.Cos(Math.PI / 4))
+                        Dim sin45 = CSng(Math.Sin(Math.PI / 4))
+                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, cos45, sin45, 0, 0, 240))
+                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, sin45, -cos45, 0, 0, 240))
+                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -cos45, -sin45, 0, 0, 240))
+                        Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -sin45, cos45, 0, 0, 240))
                     End If
                 Next
             Case SalkStates.Deploying
