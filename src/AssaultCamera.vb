@@ -114,11 +114,11 @@ Public Class AssaultCamera
         ElseIf Not screwed Then
             If internalcounter = 24 Then
                 internalcounter = 0
-                ' Shots start from the centre (16 = HALFWIDTH).
-                Q.Monsters.Add(New Lightball(mr.X + 16, mr.Y + 16, 8 * xmultiplier, 8 * ymultiplier, _
+                ' Shots start from the centre.
+                Q.Monsters.Add(New Lightball(mr.X + HALFWIDTH, mr.Y + HALFHEIGHT, 8 * xmultiplier, 8 * ymultiplier, _
              0, 0, 50, Me))
             ElseIf internalcounter = 12 Then
-                Q.Monsters.Add(New Lightball(mr.X + 16, mr.Y + 16, 8 * xmultiplier, 8 * ymultiplier, _
+                Q.Monsters.Add(New Lightball(mr.X + HALFWIDTH, mr.Y + HALFHEIGHT, 8 * xmultiplier, 8 * ymultiplier, _
              0, 0, 50, Me))
             End If
         Else
@@ -146,7 +146,7 @@ Public Class AssaultCamera
         Dim origin, destination, relative As Vector2
         ' Aims from the camera centre toward the light as a unit vector. A repeat call during an
         ' attack re-arms two blasts.
-        origin = New Vector2(mr.X + 16, mr.Y + 16)
+        origin = New Vector2(mr.X + HALFWIDTH, mr.Y + HALFHEIGHT)
         destination = New Vector2(P.X, P.Y)
         relative = Vector2.Subtract(destination, origin)
         relative.Normalize()

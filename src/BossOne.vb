@@ -712,7 +712,7 @@ Public Class BossOne
         End Select
 
         If goleft Then
-            mr.Offset(-2.0!, 0.0!)
+            mr.Offset(-MOVESPEED, 0.0!)
 
             ' le and re are the edges of the last surface landed on. Walking fully past an edge
             ' starts a fall from rest. Until the first landing both are 0, so any rightward step
@@ -732,7 +732,7 @@ Public Class BossOne
         End If
 
         If goright Then
-            mr.Offset(2.0!, 0.0!)
+            mr.Offset(MOVESPEED, 0.0!)
 
             If mr.Left > re AndAlso Not jumping Then
                 jumping = True

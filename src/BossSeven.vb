@@ -290,7 +290,7 @@ Public Class BossSeven
                 ElseIf internalcounter = 200 Then
                     internalcounter = 0
                     ' Takes effect at 1080 HP or less; above that the chain restarts.
-                    If HP <= 360 * 3 Then
+                    If HP <= PHASEHP * 3 Then
                         atk = AtkSetSeven.Twister
                     Else
                         atk = AtkSetSeven.PlasticForceField
@@ -355,7 +355,7 @@ Public Class BossSeven
                 ElseIf internalcounter = 250 Then
                     internalcounter = 0
                     ' Takes effect at 720 HP or less; above that the chain restarts.
-                    If HP <= 360 * 2 Then
+                    If HP <= PHASEHP * 2 Then
                         atk = AtkSetSeven.DoubleHandBlaster
                     Else
                         atk = AtkSetSeven.PlasticForceField
@@ -427,7 +427,7 @@ Public Class BossSeven
                 ElseIf internalcounter = 205 Then
                     internalcounter = 0
                     ' Takes effect at 360 HP or less; above that the chain restarts.
-                    If HP <= 360 Then
+                    If HP <= PHASEHP Then
                         atk = AtkSetSeven.Abhorration
                     Else
                         atk = AtkSetSeven.PlasticForceField

@@ -260,7 +260,7 @@ Public Class Gobblet
                 ' distance at the start of the tick.
                 If diffX < ATKRANGE Then
                     state = GobbletStates.Soar
-                    sorx = -11
+                    sorx = -SOARSPEED
                     sory = 0
                 End If
             Else

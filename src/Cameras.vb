@@ -35,7 +35,7 @@ Public Class RollingCamera
 
 #Region "Constructors"
     Public Sub New(ByVal Xo As Single, ByVal Yo As Single, ByVal Platform As RectangleF, ByVal Spd As Single, ByVal Angle As Single)
-        mr = New RectangleF(Xo, Yo, 32, 32)
+        mr = New RectangleF(Xo, Yo, MYWIDTH, MYHEIGHT)
         ' Spd 8 rolls 2 per frame.
         rollspd = Spd / 4.0F
         le = Platform.Left
@@ -195,7 +195,7 @@ Public Class SwivelCamera
 
 #Region "Constructors"
     Public Sub New(ByVal Xo As Single, ByVal Yo As Single, ByVal AngleSpeed As Single)
-        mr = New RectangleF(Xo, Yo, 32, 32)
+        mr = New RectangleF(Xo, Yo, MYWIDTH, MYHEIGHT)
         ' Per-frame angle step in radians. AngleSpeed 3 sweeps from 0 to 90 degrees in 30 frames,
         ' and AngleSpeed 0 keeps the beam fixed at ang 0.
         angspd = AngleSpeed * Math.PI / 180

@@ -203,7 +203,7 @@ Public Class Ejectent
             ' Move first, then accelerate. From INITVELOC the steps are -16, -15, ... 0, so a jump
             ' rises 1+2+...+16 = 136 before falling. Speed is capped at TERMINALVELOCITY.
             mr.Offset(0, fallspeed)
-            fallspeed += 1
+            fallspeed += GRAVITY
             If fallspeed >= TERMINALVELOCITY Then fallspeed = TERMINALVELOCITY
             For Each E As RectangleF In Q.Platforms
                 ' One-way landing. fallspeed was already raised by one after the move, so

@@ -21,7 +21,7 @@ Public Class Faruno
     Private Const TIMEOUT As Integer = 80
 
     Public Sub New(ByVal L As Integer, ByVal T As Integer, ByVal LeftEnd As Integer, ByVal RightEnd As Integer, ByVal MovingLeft As Boolean, ByVal Speed As Single, ByVal RI As Random)
-        mr = New RectangleF(L, T, 32, 32)
+        mr = New RectangleF(L, T, MYWIDTH, MYHEIGHT)
         le = LeftEnd
         re = RightEnd
         goingleft = MovingLeft
@@ -38,7 +38,7 @@ Public Class Faruno
     Public Sub New(ByVal SourceRect As RectangleF, ByVal LeftOffset As Integer, ByVal MovingLeft As Boolean, ByVal RI As Random)
         ' Sets the Faruno on top of SourceRect, with its bottom edge on the rect's top, and lets
         ' it patrol the rect's full width.
-        mr = New RectangleF(SourceRect.Left + LeftOffset, SourceRect.Top - 32, 32, 32)
+        mr = New RectangleF(SourceRect.Left + LeftOffset, SourceRect.Top - MYHEIGHT, MYWIDTH, MYHEIGHT)
         le = SourceRect.Left
         re = SourceRect.Right
         goingleft = MovingLeft
@@ -157,7 +157,7 @@ Public Class Faruno
 
     Public ReadOnly Property Height() As Single Implements IMonster.Height
         Get
-            Return 32
+            Return MYHEIGHT
         End Get
     End Property
 
@@ -243,7 +243,7 @@ Public Class Faruno
     ''' </summary>
     Public ReadOnly Property Width() As Single Implements IMonster.Width
         Get
-            Return 32
+            Return MYWIDTH
         End Get
     End Property
 End Class

@@ -53,7 +53,7 @@ Public Class GrimLeaper
                 ' it jumped, with no ground check.
                 mr.Offset(0, initheight - mr.Bottom)
             End If
-            fallspeed += 1
+            fallspeed += GRAVITY
         Else
             ' Counts only while grounded, so the 16-tick wait starts fresh after each landing.
             internalcounter += 1

@@ -153,7 +153,7 @@ Public Class Jeefly
     End Sub
     Public ReadOnly Property Height() As Single Implements IMonster.Height
         Get
-            Return 32
+            Return MYHEIGHT
         End Get
     End Property
     Public ReadOnly Property ID() As Integer Implements IMonster.ID
@@ -168,7 +168,7 @@ Public Class Jeefly
     End Property
     Public ReadOnly Property Width() As Single Implements IMonster.Width
         Get
-            Return 32
+            Return MYWIDTH
         End Get
     End Property
 

@@ -209,7 +209,7 @@ Public Class Leach
             ' Speed grows after the offset. From INITVELOC of -16 the leach moves -16, -15 ... -1,
             ' then 0, rising 136 units over 16 ticks. On level ground it lands about 33 ticks
             ' after takeoff, so the cap of 20 only matters on longer drops.
-            fallspeed += 1
+            fallspeed += GRAVITY
             If fallspeed >= TERMINALVELOCITY Then fallspeed = TERMINALVELOCITY
             For Each PF As RectangleF In Q.Platforms
                 ' One-way platform: the leach lands only if its bottom crossed the top this tick.

@@ -52,7 +52,7 @@ Public Class Modular
 
     Public ReadOnly Property Height() As Single Implements IMonster.Height
         Get
-            Return 32
+            Return MYHEIGHT
         End Get
     End Property
 
@@ -120,7 +120,7 @@ Public Class Modular
 
     Public ReadOnly Property Width() As Single Implements IMonster.Width
         Get
-            Return 32
+            Return MYWIDTH
         End Get
     End Property
 

@@ -325,7 +325,7 @@ Public Class PhaseOne
 
             Dim SR As AutoSuiteReturn = LevelSuite.PlatformJump(Q.Platforms, mr, veloc, (3 / 2 / 2 / 2))
             ' Only a nonzero RetState carries a result.
-            If SR.RetState > CType(0, SuiteReturnType) Then
+            If SR.RetState > SuiteReturnType.NoReturn Then
                 If SR.RetState = SuiteReturnType.Landing Then
                     jumping = False
                     le = SR.IncValue.Left
@@ -336,7 +336,7 @@ Public Class PhaseOne
             ' Here jumping = False is a comparison, not an assignment. It passes whether a landing
             ' already happened this frame.
             SR = LevelSuite.WallJump(Q.Walls, mr, veloc, jumping = False)
-            If SR.RetState > CType(0, SuiteReturnType) Then
+            If SR.RetState > SuiteReturnType.NoReturn Then
                 If SR.RetState = SuiteReturnType.Crush Then
                     jumping = True
                     ' On a crush the box is moved 0.6 below the block and keeps falling from rest.
@@ -355,7 +355,7 @@ Public Class PhaseOne
                 End If
             End If
             SR = LevelSuite.WallJump(Q.Extrawalls, mr, veloc, jumping = False)
-            If SR.RetState > CType(0, SuiteReturnType) Then
+            If SR.RetState > SuiteReturnType.NoReturn Then
                 If SR.RetState = SuiteReturnType.Crush Then
                     jumping = True
                     mr.Offset(0, SR.IncValue.Bottom - mr.Top + 0.6F)
@@ -371,7 +371,7 @@ Public Class PhaseOne
                 End If
             End If
             SR = LevelSuite.WallJump(Q.Groundwalls, mr, veloc, jumping = False)
-            If SR.RetState > CType(0, SuiteReturnType) Then
+            If SR.RetState > SuiteReturnType.NoReturn Then
                 If SR.RetState = SuiteReturnType.Crush Then
                     jumping = True
                     mr.Offset(0, SR.IncValue.Bottom - mr.Top + 0.6F)
@@ -387,7 +387,7 @@ Public Class PhaseOne
                 End If
             End If
             SR = LevelSuite.WallJump(Q.Crates, mr, veloc, jumping = False)
-            If SR.RetState > CType(0, SuiteReturnType) Then
+            If SR.RetState > SuiteReturnType.NoReturn Then
                 If SR.RetState = SuiteReturnType.Crush Then
                     jumping = True
                     mr.Offset(0, SR.IncValue.Bottom - mr.Top + 0.6F)

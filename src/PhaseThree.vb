@@ -179,7 +179,7 @@ Public Class PhaseThree
                     If mr.Y > TOPBOUND AndAlso mr.X > LEFTBOUND Then
                         mr.Offset(0, -10)
                     ElseIf mr.X > LEFTBOUND Then
-                        mr.Offset(-6, 0)
+                        mr.Offset(-HORIZSPEED, 0)
                     Else
                         mr.Offset(0, 10)
                         If mr.Top >= BOTTOMBOUND Then
@@ -203,7 +203,7 @@ Public Class PhaseThree
                     If mr.Y > TOPBOUND AndAlso mr.X < RIGHTBOUND Then
                         mr.Offset(0, -10)
                     ElseIf mr.X < RIGHTBOUND Then
-                        mr.Offset(6, 0)
+                        mr.Offset(HORIZSPEED, 0)
                     Else
                         mr.Offset(0, 10)
                         If mr.Top >= BOTTOMBOUND Then

@@ -232,17 +232,14 @@ Public Class SelfCorkwheel
   Loc.X = mr.X
   Loc.Y = mr.Y
  End Sub 'Move
- ''' <summary>
- ''' Must match MYHEIGHT, and Width must match MYWIDTH; the hit box is built from those constants.
- ''' </summary>
  Public Overrides ReadOnly Property Height() As Single
   Get
-   Return 14
+   Return MYHEIGHT
   End Get
  End Property
  Public Overrides ReadOnly Property Width() As Single
   Get
-   Return 14
+   Return MYWIDTH
   End Get
  End Property 'Width
 End Class

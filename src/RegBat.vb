@@ -124,7 +124,7 @@ Public Class RegBat
 
     ReadOnly Property Height() As Single Implements IMonster.Height
         Get
-            Return 15
+            Return FLYHEIGHT
         End Get
     End Property
 
@@ -144,9 +144,9 @@ Public Class RegBat
         Get
 
             If state = BatStates.Perched Then
-                Return 9
+                Return PERCHWIDTH
             End If
-            Return 26
+            Return FLYWIDTH
         End Get
     End Property
 

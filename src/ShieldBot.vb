@@ -234,7 +234,7 @@ Public Class PennyRifle
     Private Const MYHEIGHT As Single = 32
 
     Public Sub New(ByVal Xo As Single, ByVal Yo As Single)
-        mr = New RectangleF(Xo, Yo, 32, 32)
+        mr = New RectangleF(Xo, Yo, MYWIDTH, MYHEIGHT)
         hp = 3
     End Sub
 
@@ -358,7 +358,7 @@ Public Class ShieldShock
     Private Const XAZ As Single = 120
 
     Public Sub New(ByVal Xo As Single, ByVal Yo As Single, ByVal Facingleft As Boolean)
-        mr = New RectangleF(Xo, Yo, 32, 32)
+        mr = New RectangleF(Xo, Yo, MYWIDTH, MYHEIGHT)
         goingleft = Facingleft
         hp = 5
         operating = False
