@@ -238,9 +238,8 @@ Namespace Project3
                     ' the current spot, which gives the no-move case. place takes the old dest
                     ' before dest is overwritten, because the route tables read place as the
                     ' origin.
-                    Dim NewAtk = Ri.Next(6)
                     place = dest
-                    dest = NewAtk
+                    dest = Ri.Next(6)
                     ' 80 + 30 + 120 + 30 = 260. After the decrement the routes count from 259.
                     internalcounter = 80 + 30 + 120 + 30
                 End If
@@ -258,9 +257,8 @@ Namespace Project3
                     Q.Monsters.Add(New Rubberet(mr.X + 50, mr.Y + 60, -(VelX * 2), -(VelY * 2), 0, 0, 80 * 3.75))
                 ElseIf internalcounter <= 0 Then
                     mystate = BossStates.Transiting
-                    Dim NewAtk = Ri.Next(6)
                     place = dest
-                    dest = NewAtk
+                    dest = Ri.Next(6)
                     ' This is the same reset as the attack cycle, so transit timing does not
                     ' depend on which state the boss left.
                     internalcounter = 80 + 30 + 120 + 30

@@ -54,8 +54,7 @@ Public Class SelfNapalm : Inherits SelfBullet
             End If
         Next
         For Each mover As IWallmove In Q.Mobilewalls
-            Dim box As RectangleF = mover.Loc
-            If box.Contains(Loc) Then
+            If mover.Loc.Contains(Loc) Then
                 crashed = True
             End If
         Next
@@ -147,8 +146,7 @@ Public Class SelfRubberet : Inherits Project3.SelfBullet
             End If
         Next
         For Each mover As IWallmove In Q.Mobilewalls
-            Dim box As RectangleF = mover.Loc
-            If box.Contains(Loc) Then
+            If mover.Loc.Contains(Loc) Then
                 Veloc.X = -Veloc.X
                 Loc.X += Veloc.X
             End If
@@ -219,8 +217,7 @@ Public Class SelfRubberet : Inherits Project3.SelfBullet
             End If
         Next
         For Each mover As IWallmove In Q.Mobilewalls
-            Dim box As RectangleF = mover.Loc
-            If box.Contains(Loc) Then
+            If mover.Loc.Contains(Loc) Then
                 Veloc.Y = -Veloc.Y
                 Loc.Y += Veloc.Y
             End If
@@ -313,8 +310,7 @@ Public Class Screwer : Inherits Bullet
             End If
         Next
         For Each mover As IWallmove In Q.Mobilewalls
-            Dim box As RectangleF = mover.Loc
-            If box.Contains(Loc) Then
+            If mover.Loc.Contains(Loc) Then
                 crashed = True
             End If
         Next

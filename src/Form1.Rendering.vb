@@ -136,7 +136,6 @@ Partial Public Class Form1
 
         'Draw X-lucent geometry (lavas, waters and glasses)
         D9.Transform.World = Matrix.Identity
-        D9.Transform.World = Matrix.Identity
         ' The translucent volumes are untextured and get their colour from vertex diffuse and the
         ' material set for each group.
         D9.SetTexture(0, Nothing)

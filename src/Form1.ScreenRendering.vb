@@ -73,7 +73,7 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
         D9.Material = Luminous
         D9.SetStreamSource(0, Billboard, 0)
         D9.VertexFormat = VertexFormats.Texture1 Or VertexFormats.Position Or VertexFormats.Diffuse
-        Dim J0 As Integer = 0, N As Integer = 0
+        Dim N As Integer = 0
 
         ' Sprite 0 appears only once CtrTwo reaches EQUIPMAXTIMER (500).
         If CtrTwo >= EQUIPMAXTIMER Then
@@ -468,7 +468,7 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
         D9.Material = Luminous
         D9.SetStreamSource(0, Billboard, 0)
         D9.VertexFormat = VertexFormats.Texture1 Or VertexFormats.Position Or VertexFormats.Diffuse
-        Dim I As Integer = 0, N As Integer = 0
+        Dim N As Integer = 0
 
         ' Only even values draw sprite 0; odd values, negative ones included, leave it out for
         ' that frame.

@@ -302,8 +302,7 @@ Public Class StoneBullet
   Next
   Dim m As IWallmove
   For Each m In Q.Mobilewalls
-   Dim r2 As RectangleF = m.Loc
-   If r2.Contains(Loc) Then
+   If m.Loc.Contains(Loc) Then
     crashed = True
    End If
   Next
@@ -412,8 +411,7 @@ Public Class SelfStoneBullet
   Next
   Dim m As IWallmove
   For Each m In Q.Mobilewalls
-   Dim r2 As RectangleF = m.Loc
-   If r2.Contains(Loc) Then
+   If m.Loc.Contains(Loc) Then
     crashed = True
    End If
   Next

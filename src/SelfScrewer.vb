@@ -51,8 +51,7 @@ Public Class SelfScrewer : Inherits SelfBullet
 
         Next
         For Each W As IWallmove In Q.Mobilewalls
-            Dim PR As RectangleF = W.Loc
-            If PR.Contains(Loc) Then crashed = True
+            If W.Loc.Contains(Loc) Then crashed = True
         Next
         For Each O As OpenerSwitch In Q.RTDs
             ' Either the gate or the switch of an opener counts as a hit.

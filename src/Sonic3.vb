@@ -177,8 +177,7 @@ Namespace Project3
         Public Sub New(ByVal WindowHandle As IntPtr, ByVal TrackNameList() As String)
             DS = New Microsoft.DirectX.DirectSound.Device
             DS.SetCooperativeLevel(WindowHandle, Microsoft.DirectX.DirectSound.CooperativeLevel.Priority)
-            Dim UBX As Integer = TrackNameList.GetUpperBound(0)
-            ReDim Trx(UBX)
+            ReDim Trx(TrackNameList.GetUpperBound(0))
             For I As Integer = 0 To Trx.GetUpperBound(0)
                 Trx(I) = New Microsoft.DirectX.DirectSound.SecondaryBuffer(TrackNameList(I), DS)
             Next
