@@ -172,7 +172,7 @@ Partial Public Class Form1
                 For Each Ladder In Q.Ropes
                     If Player.Loc.IntersectsWith(Ladder) Then
                         ' Ropes centre the player: 8 is half the player width, matching the centre
-                        ' used at 927. For example, a rope at Left 100 with Width 10 gives X 97.
+                        ' the camera follows below. For example, a rope at Left 100 with Width 10 gives X 97.
                         Player.Loc.X = Ladder.Left + Ladder.Width / 2 - 8
                         Player.IsClimbing = True
                         Player.LB = Ladder.Bottom
@@ -244,8 +244,8 @@ Partial Public Class Form1
             End If
         End If
         Dim RideDx As Single
-        ' While riding a mobile wall, the ground ends shift with it, so the walk-off test at
-        ' 263/278 follows the wall. The side check in the direction of motion runs first. RideDy
+        ' While riding a mobile wall, the ground ends shift with it, so the walk-off test in
+        ' the two movement checks follows the wall. The side check in the direction of motion runs first. RideDy
         ' keeps dY for the vertical ride below.
         If MobileIndex >= 0 Then
             MobileWall = Q.Mobilewalls(MobileIndex)
@@ -427,7 +427,7 @@ Partial Public Class Form1
             Next
         End If
         ' From here on xUp is reused to mean the head hit a static ceiling this frame. A mobile
-        ' wall head bump at 702 then counts as a squish.
+        ' wall head bump further down then counts as a squish.
         xUp = False
         Dim JumpHurdle As AutoSuiteReturn
         Dim LandedOnTrap As Boolean
@@ -725,7 +725,7 @@ Partial Public Class Form1
                         Player.HorizontVeloc = 0
                         Player.Loc.Offset(0, JumpHurdle.IncValue.Top - Player.Loc.Bottom)
                         ' This remembers the glass under the feet, so a shot that shatters it
-                        ' later (1076) drops the player.
+                        ' later drops the player.
                         BreakGlassIndex = Q.Glasses.IndexOf(JumpHurdle.IncValue)
                         If MobileHeadBump Then Player.HP = 0
                     End If
@@ -738,7 +738,7 @@ Partial Public Class Form1
 
             Player.Loc.X = Convert.ToSingle(Round(Player.Loc.Left * 1000, 0)) / 1000
             Player.Loc.Y = Convert.ToSingle(Round(Player.Loc.Top * 1000, 0)) / 1000
-            ' MobileHeadBump is cleared here, just before the mobile wall check, and only a head bump at 705
+            ' MobileHeadBump is cleared here, just before the mobile wall check, and only the head bump below
             ' sets it again. The static wall checks above therefore see the value from the
             ' previous frame: landing on one of them right after a mobile wall head bump kills the
             ' player.
@@ -903,7 +903,7 @@ Partial Public Class Form1
                     Player.RightEnd = JumpHurdle.IncValue.Right
                     Player.Veloc = 0
                     PNMIndex = JumpHurdle.Extra
-                    ' The pneumo setting is applied every frame at 876 for as long as PNMIndex
+                    ' The pneumo setting is applied every frame after the switches for as long as PNMIndex
                     ' points at it.
                     PNMData = ICECLOSENESS * JumpHurdle.ExtraTwo
                 ElseIf JumpHurdle.RetState = SuiteReturnType.HeadBanger Then
@@ -1039,7 +1039,7 @@ Partial Public Class Form1
         Dim BossHP, BossMaxHP As Integer
         y = 0
         ' The index advances only when the monster stays. Removing a dead one shifts the next into
-        ' slot y. Count is re-read each pass, so shots added at 1001 are handled this frame.
+        ' slot y. Count is re-read each pass, so shots added inside the loop are handled this frame.
         While y < Q.Monsters.Count
             dahMonster = Q.Monsters(y)
             If dahMonster.Dead Then
