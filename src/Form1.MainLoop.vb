@@ -275,7 +275,7 @@ Partial Public Class Form1
                             ' grows. From rest the steps are 0.38, then 0.76, and so on.
                             Player.Loc.Offset(0, Player.Veloc + GRAVITY) : Player.Veloc += GRAVITY
                             ' This caps falling speed at 20 units per frame.
-                            If Player.Veloc >= 20 Then Player.Veloc = 20
+                            If Player.Veloc >= TERMINALVELOCITY Then Player.Veloc = TERMINALVELOCITY
                         End If
                         If Player.IsJumping Then
                             Dim Bnx As AutoSuiteReturn = LevelSuite.WallJump(Q.Walls, Player.Loc, Player.Veloc, False)

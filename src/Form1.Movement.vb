@@ -67,12 +67,12 @@ Partial Public Class Form1
                             Else
                                 Player.HorizontVeloc += ICEUPSPEED
                             End If
-                            If Player.HorizontVeloc > 4 Then Player.HorizontVeloc = 4
+                            If Player.HorizontVeloc > ICEMAXSPEED Then Player.HorizontVeloc = ICEMAXSPEED
                         Else
                             If Player.InWater Then
                                 Player.Loc.Offset(SUBFASTMOVESPEED, 0)
                             Else
-                                Player.Loc.Offset(3, 0)
+                                Player.Loc.Offset(FASTMOVESPEED, 0)
                             End If
                         End If
                     Else
@@ -82,12 +82,12 @@ Partial Public Class Form1
                             Else
                                 Player.HorizontVeloc += ICEUPSPEED
                             End If
-                            If Player.HorizontVeloc > 4 Then Player.HorizontVeloc = 4
+                            If Player.HorizontVeloc > ICEMAXSPEED Then Player.HorizontVeloc = ICEMAXSPEED
                         Else
                             If Player.InWater Then
-                                Player.Loc.Offset(1, 0)
+                                Player.Loc.Offset(SUBMOVESPEED, 0)
                             Else
-                                Player.Loc.Offset(2, 0)
+                                Player.Loc.Offset(MOVESPEED, 0)
                             End If
                         End If
                     End If
@@ -103,31 +103,31 @@ Partial Public Class Form1
                                 If Player.IceStopEnable AndAlso Player.HorizontVeloc > 0 Then
                                     ' Reversing left on ice with IceStopEnable snaps speed to
                                     ' -0.2.
-                                    Player.HorizontVeloc = -0.2F
+                                    Player.HorizontVeloc = -ICEUPSPEED
                                 Else
                                     Player.HorizontVeloc -= ICEUPSPEED
                                 End If
-                                If -Player.HorizontVeloc > 4 Then Player.HorizontVeloc = -4
+                                If -Player.HorizontVeloc > ICEMAXSPEED Then Player.HorizontVeloc = -ICEMAXSPEED
                             Else
                                 If Player.InWater Then
-                                    Player.Loc.Offset(-1.5F, 0)
+                                    Player.Loc.Offset(-SUBFASTMOVESPEED, 0)
                                 Else
-                                    Player.Loc.Offset(-3, 0)
+                                    Player.Loc.Offset(-FASTMOVESPEED, 0)
                                 End If
                             End If
                         Else
                             If Player.OnIce Then
                                 If Player.IceStopEnable AndAlso Player.HorizontVeloc > 0 Then
-                                    Player.HorizontVeloc = -0.2F
+                                    Player.HorizontVeloc = -ICEUPSPEED
                                 Else
                                     Player.HorizontVeloc -= ICEUPSPEED
                                 End If
-                                If -Player.HorizontVeloc > 4 Then Player.HorizontVeloc = -4
+                                If -Player.HorizontVeloc > ICEMAXSPEED Then Player.HorizontVeloc = -ICEMAXSPEED
                             Else
                                 If Player.InWater Then
-                                    Player.Loc.Offset(-1, 0)
+                                    Player.Loc.Offset(-SUBMOVESPEED, 0)
                                 Else
-                                    Player.Loc.Offset(-2, 0)
+                                    Player.Loc.Offset(-MOVESPEED, 0)
                                 End If
                             End If
                         End If
@@ -441,7 +441,7 @@ Partial Public Class Form1
                     ' water and at 20 in air, and major level 8 uses LOWGRAVITY.
                     Player.Loc.Offset(0, Player.Veloc + SUBGRAVITY)
                     Player.Veloc += SUBGRAVITY
-                    If Player.Veloc >= 9 Then Player.Veloc = 9
+                    If Player.Veloc >= SUBTERMINAL Then Player.Veloc = SUBTERMINAL
                 Else
 
                     If LevelMajor = 8 Then
@@ -451,7 +451,7 @@ Partial Public Class Form1
                         Player.Loc.Offset(0, Player.Veloc + GRAVITY)
                         Player.Veloc += GRAVITY
                     End If
-                    If Player.Veloc >= 20 Then Player.Veloc = 20
+                    If Player.Veloc >= TERMINALVELOCITY Then Player.Veloc = TERMINALVELOCITY
                 End If
 
             End If
@@ -1096,7 +1096,7 @@ Partial Public Class Form1
                                 If Player.EvadeUp Then
                                     Player.TemporarilyInvulnerable = HIGHINVULN
                                 Else
-                                    Player.TemporarilyInvulnerable = 30
+                                    Player.TemporarilyInvulnerable = INVULNTIME
                                 End If
                                 If Tick Mod 2 = 0 Then
                                     Bbx.PlayWave(14, True)
