@@ -260,7 +260,7 @@ Partial Public Class Form1
                         Wall = New RectangleF(-1, 1000, 0, 0)
 
                         'also play sound
-                        Bbx.PlayWave(9, True)
+                        Bbx.PlayWave(SonicEventType.BreakGlass, True)
 
                         'update level
                         Q.Glasses(BreakGlassIndex) = Wall
@@ -381,7 +381,7 @@ Partial Public Class Form1
                 ' Row 0 plays a sample sound at the current wave volume; row 2 opens the controls
                 ' menu.
                 If Selexion = 0 Then
-                    Bbx.PlayWave(7, True)
+                    Bbx.PlayWave(SonicEventType.Shoot, True)
                 ElseIf Selexion = 2 Then
                     CtrTwo = 800
                     MyMode = DisplayMode.ControlsMenu

@@ -385,7 +385,7 @@ Partial Public Class Form1
                         If Player.IsJumping AndAlso Player.Veloc > SBARINITIALVELOCITY Then
                             Player.IsJumping = False
                             Player.IsLongJumping = False
-                            Bbx.PlayWave(5, Player.Veloc > 5)
+                            Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                             Player.OnIce = False
                             Player.HorizontVeloc = 0
                             Player.OnSlope = False
@@ -465,7 +465,7 @@ Partial Public Class Form1
                     If JumpHurdle.RetState = SuiteReturnType.Landing Then
                         Player.IsJumping = False
                         Player.IsLongJumping = False
-                        Bbx.PlayWave(5, Player.Veloc > 5)
+                        Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                         Player.LeftEnd = JumpHurdle.IncValue.Left
                         Player.RightEnd = JumpHurdle.IncValue.Right
                         Player.AnimCycler = 0
@@ -484,7 +484,7 @@ Partial Public Class Form1
                 If JumpHurdle.RetState = SuiteReturnType.Landing Then
                     Player.IsJumping = False
                     Player.IsLongJumping = False
-                    Bbx.PlayWave(5, Player.Veloc > 5)
+                    Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                     Player.OnIce = False
                     Player.HorizontVeloc = 0
                     Player.LeftEnd = JumpHurdle.TrpValue.R.Left
@@ -504,7 +504,7 @@ Partial Public Class Form1
                     If JumpHurdle.RetState = SuiteReturnType.Landing Then
                         Player.IsJumping = False
                         Player.IsLongJumping = False
-                        Bbx.PlayWave(5, Player.Veloc > 5)
+                        Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                         Player.OnIce = True
                         Player.LeftEnd = JumpHurdle.IncValue.Left
                         Player.RightEnd = JumpHurdle.IncValue.Right
@@ -526,14 +526,14 @@ Partial Public Class Form1
                 ' rest.
                 If JumpHurdle.RetState = SuiteReturnType.Crush Then
                     Player.IsJumping = True
-                    Bbx.PlayWave(5, Player.Veloc > 5)
+                    Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                     Player.OnSlope = False
                     Player.Loc.Offset(0, JumpHurdle.IncValue.Bottom - Player.Loc.Top + GRAVITYTH)
                     Player.Veloc = 0
                 ElseIf JumpHurdle.RetState = SuiteReturnType.Landing Then
                     Player.IsJumping = False
                     Player.IsLongJumping = False
-                    Bbx.PlayWave(5, Player.Veloc > 5)
+                    Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                     Player.LeftEnd = JumpHurdle.IncValue.Left
                     Player.RightEnd = JumpHurdle.IncValue.Right
                     Player.AnimCycler = 0
@@ -553,14 +553,14 @@ Partial Public Class Form1
             If JumpHurdle.RetState > 0 Then
                 If JumpHurdle.RetState = SuiteReturnType.Crush Then
                     Player.IsJumping = True
-                    Bbx.PlayWave(5, Player.Veloc > 5)
+                    Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                     Player.OnSlope = False
                     Player.Loc.Offset(0, JumpHurdle.IncValue.Bottom - Player.Loc.Top + GRAVITYTH)
                     Player.Veloc = 0
                 ElseIf JumpHurdle.RetState = SuiteReturnType.Landing Then
                     Player.IsJumping = False
                     Player.IsLongJumping = False
-                    Bbx.PlayWave(5, Player.Veloc > 5)
+                    Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                     Player.LeftEnd = JumpHurdle.IncValue.Left
                     Player.RightEnd = JumpHurdle.IncValue.Right
                     Player.AnimCycler = 0
@@ -580,12 +580,12 @@ Partial Public Class Form1
             If JumpHurdle.RetState > 0 Then
                 If JumpHurdle.RetState = SuiteReturnType.Crush Then
                     Player.IsJumping = True
-                    Bbx.PlayWave(5, Player.Veloc > 5)
+                    Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                     Player.OnSlope = False
                     Player.Loc.Offset(0, JumpHurdle.IncValue.Bottom - Player.Loc.Top + GRAVITYTH)
                     Player.Veloc = 0
                 ElseIf JumpHurdle.RetState = SuiteReturnType.Landing Then
-                    Bbx.PlayWave(5, Player.Veloc > 5)
+                    Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                     Player.IsJumping = False
                     Player.IsLongJumping = False
                     Player.LeftEnd = JumpHurdle.IncValue.Left
@@ -607,14 +607,14 @@ Partial Public Class Form1
             If JumpHurdle.RetState > 0 Then
                 If JumpHurdle.RetState = SuiteReturnType.Crush Then
                     Player.IsJumping = True
-                    Bbx.PlayWave(5, Player.Veloc > 5)
+                    Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                     Player.OnSlope = False
                     Player.Loc.Offset(0, JumpHurdle.IncValue.Bottom - Player.Loc.Top + GRAVITYTH)
                     Player.Veloc = 0
                 ElseIf JumpHurdle.RetState = SuiteReturnType.Landing Then
                     Player.IsJumping = False
                     Player.IsLongJumping = False
-                    Bbx.PlayWave(5, Player.Veloc > 5)
+                    Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                     Player.LeftEnd = JumpHurdle.IncValue.Left
                     Player.RightEnd = JumpHurdle.IncValue.Right
                     Player.AnimCycler = 0
@@ -635,14 +635,14 @@ Partial Public Class Form1
 
                 If JumpHurdle.RetState = SuiteReturnType.Crush Then
                     Player.IsJumping = True
-                    Bbx.PlayWave(5, Player.Veloc > 5)
+                    Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                     Player.OnSlope = False
                     Player.Loc.Offset(0, JumpHurdle.IncValue.Bottom - Player.Loc.Top + GRAVITYTH)
                     Player.Veloc = 0
                 ElseIf JumpHurdle.RetState = SuiteReturnType.Landing Then
                     Player.IsJumping = False
                     Player.IsLongJumping = False
-                    Bbx.PlayWave(5, Player.Veloc > 5)
+                    Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                     Player.LeftEnd = JumpHurdle.IncValue.Left
                     Player.RightEnd = JumpHurdle.IncValue.Right
                     Player.AnimCycler = 0
@@ -662,14 +662,14 @@ Partial Public Class Form1
             If JumpHurdle.RetState > 0 Then
                 If JumpHurdle.RetState = SuiteReturnType.Crush Then
                     Player.IsJumping = True
-                    Bbx.PlayWave(5, Player.Veloc > 5)
+                    Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                     Player.OnSlope = False
                     Player.Loc.Offset(0, JumpHurdle.IncValue.Bottom - Player.Loc.Top + GRAVITYTH)
                     Player.Veloc = 0
                 ElseIf JumpHurdle.RetState = SuiteReturnType.Landing Then
                     Player.IsJumping = False
                     Player.IsLongJumping = False
-                    Bbx.PlayWave(5, Player.Veloc > 5)
+                    Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                     Player.LeftEnd = JumpHurdle.IncValue.Left
                     Player.RightEnd = JumpHurdle.IncValue.Right
                     Player.AnimCycler = 0
@@ -690,7 +690,7 @@ Partial Public Class Form1
             If JumpHurdle.RetState > 0 Then
                 If JumpHurdle.RetState = SuiteReturnType.Crush Then
                     Player.IsJumping = True
-                    Bbx.PlayWave(10, Player.Veloc > 5)
+                    Bbx.PlayWave(SonicEventType.HitGlass, Player.Veloc > 5)
                     Player.OnSlope = False
                     Player.Loc.Offset(0, JumpHurdle.IncValue.Bottom - Player.Loc.Top + GRAVITYTH)
                     Player.Veloc = 0
@@ -700,7 +700,7 @@ Partial Public Class Form1
                     If Player.Veloc >= 15 Then
                         Player.Veloc = 0
                         Player.Loc.Offset(0, JumpHurdle.IncValue.Top - Player.Loc.Bottom)
-                        Bbx.PlayWave(9, True)
+                        Bbx.PlayWave(SonicEventType.BreakGlass, True)
                         ' The index must be read before the slot is overwritten, because IndexOf
                         ' matches on the rectangle's value.
                         y = Q.Glasses.IndexOf(JumpHurdle.IncValue)
@@ -717,7 +717,7 @@ Partial Public Class Form1
                     Else
                         Player.IsJumping = False
                         Player.IsLongJumping = False
-                        Bbx.PlayWave(10, Player.Veloc > 5)
+                        Bbx.PlayWave(SonicEventType.HitGlass, Player.Veloc > 5)
                         Player.LeftEnd = JumpHurdle.IncValue.Left
                         Player.RightEnd = JumpHurdle.IncValue.Right
                         Player.AnimCycler = 0
@@ -754,7 +754,7 @@ Partial Public Class Form1
                 ElseIf JumpHurdle.RetState = SuiteReturnType.Landing Then
                     Player.IsJumping = False
                     Player.IsLongJumping = False
-                    Bbx.PlayWave(5, Player.Veloc > 5)
+                    Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                     Player.LeftEnd = JumpHurdle.IncValue.Left
                     Player.RightEnd = JumpHurdle.IncValue.Right
                     ' For mobile walls and conveyors, Extra carries the list index of the surface
@@ -789,14 +789,14 @@ Partial Public Class Form1
             If JumpHurdle.RetState > 0 Then
                 If JumpHurdle.RetState = SuiteReturnType.Crush Then
                     Player.IsJumping = True
-                    Bbx.PlayWave(5, Player.Veloc > 5)
+                    Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                     Player.OnSlope = False
                     Player.Loc.Offset(0, JumpHurdle.IncValue.Bottom - Player.Loc.Top + GRAVITYTH)
                     Player.Veloc = 0
                 ElseIf JumpHurdle.RetState = SuiteReturnType.Landing Then
                     Player.IsJumping = False
                     Player.IsLongJumping = False
-                    Bbx.PlayWave(5, Player.Veloc > 5)
+                    Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                     Player.LeftEnd = JumpHurdle.IncValue.Left
                     Player.RightEnd = JumpHurdle.IncValue.Right
                     KonveyIndex = Convert.ToInt32(JumpHurdle.Extra)
@@ -813,14 +813,14 @@ Partial Public Class Form1
             If JumpHurdle.RetState > 0 Then
                 If JumpHurdle.RetState = SuiteReturnType.Crush Then
                     Player.IsJumping = True
-                    Bbx.PlayWave(5, Player.Veloc > 5)
+                    Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                     Player.OnSlope = False
                     Player.Loc.Offset(0, Slopedwall.R.Bottom - Player.Loc.Top + GRAVITYTH)
                     Player.Veloc = 0
                 ElseIf JumpHurdle.RetState = SuiteReturnType.Landing Then
                     Player.IsJumping = False
                     Player.IsLongJumping = False
-                    Bbx.PlayWave(5, Player.Veloc > 5)
+                    Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                     Player.OnIce = False
                     Player.HorizontVeloc = 0
                     Player.LeftEnd = JumpHurdle.TrpValue.R.Left
@@ -841,12 +841,12 @@ Partial Public Class Form1
             If JumpHurdle.RetState > 0 Then
                 If JumpHurdle.RetState = SuiteReturnType.Crush Then
                     Player.IsJumping = True
-                    Bbx.PlayWave(5, Player.Veloc > 5)
+                    Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                     Player.OnSlope = False
                     Player.Loc.Offset(0, JumpHurdle.IncValue.Bottom - Player.Loc.Top + GRAVITYTH)
                     Player.Veloc = 0
                 ElseIf JumpHurdle.RetState = SuiteReturnType.Landing Then
-                    Bbx.PlayWave(5, Player.Veloc > 5)
+                    Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                     Player.Veloc = JumpHurdle.Extra / 3.2F
                     Player.Loc.Offset(0, JumpHurdle.IncValue.Top - Player.Loc.Bottom)
                     Player.LH = JumpHurdle.IncValue.Left
@@ -861,14 +861,14 @@ Partial Public Class Form1
             If JumpHurdle.RetState > 0 Then
                 If JumpHurdle.RetState = SuiteReturnType.Crush Then
                     Player.IsJumping = True
-                    Bbx.PlayWave(5, Player.Veloc > 5)
+                    Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                     Player.OnSlope = False
                     Player.Loc.Offset(0, JumpHurdle.IncValue.Bottom - Player.Loc.Top + GRAVITYTH)
                     Player.Veloc = 0
                 ElseIf JumpHurdle.RetState = SuiteReturnType.Landing Then
                     Player.IsJumping = False
                     Player.IsLongJumping = False
-                    Bbx.PlayWave(5, Player.Veloc > 5)
+                    Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                     Player.OnIce = False
                     Player.HorizontVeloc = 0
                     Player.AnimCycler = 0
@@ -887,14 +887,14 @@ Partial Public Class Form1
             If JumpHurdle.RetState > 0 Then
                 If JumpHurdle.RetState = SuiteReturnType.Crush Then
                     Player.IsJumping = True
-                    Bbx.PlayWave(5, Player.Veloc > 5)
+                    Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                     Player.OnSlope = False
                     Player.Loc.Offset(0, JumpHurdle.IncValue.Bottom - Player.Loc.Top + GRAVITYTH)
                     Player.Veloc = 0
                 ElseIf JumpHurdle.RetState = SuiteReturnType.Landing Then
                     Player.IsJumping = False
                     Player.IsLongJumping = False
-                    Bbx.PlayWave(5, Player.Veloc > 5)
+                    Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                     Player.OnIce = False
                     Player.HorizontVeloc = 0
                     Player.AnimCycler = 0
@@ -922,7 +922,7 @@ Partial Public Class Form1
                     Else
                         Player.IsJumping = False
                         Player.IsLongJumping = False
-                        Bbx.PlayWave(5, Player.Veloc > 5)
+                        Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
                         Player.OnIce = False
                         Player.HorizontVeloc = 0
                         Player.OnSlope = False
@@ -944,7 +944,7 @@ Partial Public Class Form1
             If RTDIndex = y Then
                 Dim OldData As Single = OpSw.Data
                 OpSw.PowerUp(4)
-                Bbx.PlayWave(8, OpSw.Data = 500 AndAlso OldData <> 500)
+                Bbx.PlayWave(SonicEventType.GateOpen, OpSw.Data = 500 AndAlso OldData <> 500)
             Else
                 OpSw.Decay(LOWGRAVITY)
                 If Player.Loc.IntersectsWith(OpSw.Gate) Then
@@ -957,7 +957,7 @@ Partial Public Class Form1
             For Each Boomblast In Q.Explosions
                 If OpSw.Switch.IntersectsWith(Boomblast.Rect) Then
                     OpSw.PowerUp(15)
-                    Bbx.PlayWave(8, OpSw.Data = 500)
+                    Bbx.PlayWave(SonicEventType.GateOpen, OpSw.Data = 500)
                 End If
             Next
             Q.RTDs(y) = OpSw
@@ -994,7 +994,7 @@ Partial Public Class Form1
                     ' Entering water quarters the vertical speed. The splash plays only if more
                     ' than 2 is left, so Veloc 12 becomes 3 and splashes.
                     Player.Veloc = Player.Veloc / 4
-                    Bbx.PlayWave(6, Player.Veloc > 2)
+                    Bbx.PlayWave(SonicEventType.Splash, Player.Veloc > 2)
                 End If
                 y += 1
             Loop
@@ -1007,7 +1007,7 @@ Partial Public Class Form1
                 ' the coin can't be taken twice.
                 Coin = New RectangleF
                 Player.Coincount += 1
-                Bbx.PlayWave(12, True)
+                Bbx.PlayWave(SonicEventType.Coinage, True)
                 Q.Coins(y) = Coin
             End If
         Next
@@ -1099,9 +1099,9 @@ Partial Public Class Form1
                                     Player.TemporarilyInvulnerable = INVULNTIME
                                 End If
                                 If Tick Mod 2 = 0 Then
-                                    Bbx.PlayWave(14, True)
+                                    Bbx.PlayWave(SonicEventType.HitTwo, True)
                                 Else
-                                    Bbx.PlayWave(13, True)
+                                    Bbx.PlayWave(SonicEventType.HitOne, True)
                                 End If
                             End If
                             ' Touching a Negation fills every idle shot slot with a slow bullet
@@ -1188,7 +1188,7 @@ Partial Public Class Form1
                     While x < Q.Glasses.Count
                         Wall = Q.Glasses(x)
                         If Wall.IntersectsWith(dahMonster.Rect) Then
-                            Bbx.PlayWave(9, True)
+                            Bbx.PlayWave(SonicEventType.BreakGlass, True)
                             Q.AddShard(Wall.Left, LOWGRAVITY * Wall.Top + 0.75F * Wall.Bottom, Ri.Next(11) * 0.5F - 2.5F)
                             Q.AddShard(Wall.Right, 0.75F * Wall.Top + LOWGRAVITY * Wall.Bottom, Ri.Next(11) * 0.5F - 2.5F)
                             Q.AddShard(LOWGRAVITY * Wall.Left + 0.75F * Wall.Right, Wall.Top, Ri.Next(11) * 0.5F - 2.5F)

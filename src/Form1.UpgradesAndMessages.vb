@@ -705,7 +705,7 @@ Partial Public Class Form1
             Player.IsJumping = False
             Player.IsLongJumping = False
             ' The second argument is True only when Veloc is above 5 at the moment of landing.
-            Bbx.PlayWave(5, Player.Veloc > 5)
+            Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
             Player.OnIce = False
             Player.HorizontVeloc = 0
             Player.LeftEnd = Ret.TrpValue.R.Left
@@ -763,7 +763,7 @@ Partial Public Class Form1
         ElseIf Ret.RetState = SuiteReturnType.SlopeClimbing Then
             Player.IsJumping = False
             Player.IsLongJumping = False
-            Bbx.PlayWave(5, Player.Veloc > 5)
+            Bbx.PlayWave(SonicEventType.Landing, Player.Veloc > 5)
             Player.OnIce = False
             Player.HorizontVeloc = 0
             Player.LeftEnd = Ret.TrpValue.R.Left
