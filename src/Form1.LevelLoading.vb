@@ -10,7 +10,7 @@ Namespace Project3
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-#Region " Windows Form Designer generated code "
+#Region " Level loading "
     Private Sub LoadLevel(ByVal Filename As String)
         ' FileMode.Open throws if the file does not exist. Every read that follows depends on the
         ' fields appearing in exactly this order.
@@ -20,7 +20,7 @@ Partial Public Class Form1
         ' First read in our player's location
         With Player
             ' Only X and Y are stored; the width is fixed at 16 and the height at FRAMEDIVCONST.
-            .Loc = New RectangleF(br.ReadInt32, br.ReadInt32, 16, FRAMEDIVCONST)
+            .Loc = New RectangleF(br.ReadInt32, br.ReadInt32, CHARWIDTH, CHARHEIGHT)
             .LeftEnd = br.ReadInt32
             .RightEnd = br.ReadInt32
         End With
@@ -42,7 +42,7 @@ Partial Public Class Form1
         Q.Coins = New ArrayList(br.ReadInt32())
         For i As Integer = 1 To Q.Coins.Capacity
             ' Only the position is stored; each coin is 16 by 16.
-            Q.Coins.Add(New RectangleF(br.ReadInt32, br.ReadInt32, 16, 16))
+            Q.Coins.Add(New RectangleF(br.ReadInt32, br.ReadInt32, COINSIZE, COINSIZE))
         Next
         ' The lava...
         Q.Lavas = New ArrayList(br.ReadInt32())
@@ -54,13 +54,13 @@ Partial Public Class Form1
         For i As Integer = 1 To Q.Floaters.Capacity
             ' The two ints give a 16 by 16 box, four ints follow, then two enum codes. CType does
             ' not check enum codes, so values outside PeriodicDesignation pass through unchanged.
-            Q.Floaters.Add(New LevFloater(New RectangleF(br.ReadInt32, br.ReadInt32, 16, 16), br.ReadInt32, br.ReadInt32, br.ReadInt32, br.ReadInt32, CType(br.ReadInt32, PeriodicDesignation), CType(br.ReadInt32, PeriodicDesignation)))
+            Q.Floaters.Add(New LevFloater(New RectangleF(br.ReadInt32, br.ReadInt32, FLOATERSIZE, FLOATERSIZE), br.ReadInt32, br.ReadInt32, br.ReadInt32, br.ReadInt32, CType(br.ReadInt32, PeriodicDesignation), CType(br.ReadInt32, PeriodicDesignation)))
         Next
         ' Next the jump boards
         Q.Jumpboards = New ArrayList(br.ReadInt32)
         For i As Integer = 1 To Q.Jumpboards.Capacity
             ' Only X and Y plus one more int are stored; the board is 16 by 16.
-            Q.Jumpboards.Add(New JumpingBoard(br.ReadInt32, br.ReadInt32, 16, 16, br.ReadInt32))
+            Q.Jumpboards.Add(New JumpingBoard(br.ReadInt32, br.ReadInt32, JUMPBOARDSIZE, JUMPBOARDSIZE, br.ReadInt32))
         Next
         ' Next the RTD's...
         Q.RTDs = New ArrayList(br.ReadInt32)
@@ -107,7 +107,7 @@ Partial Public Class Form1
         Next
         ' The exit door and the upgrade are single entries, each two ints for position with a
         ' FRAMEDIVCONST square size.
-        Exitdoor = New RectangleF(br.ReadInt32, br.ReadInt32, FRAMEDIVCONST, FRAMEDIVCONST)
+        Exitdoor = New RectangleF(br.ReadInt32, br.ReadInt32, EXITSIZE, EXITSIZE)
         Upgrade = New RectangleF(br.ReadInt32, br.ReadInt32, FRAMEDIVCONST, FRAMEDIVCONST)
         Q.Verticals = New ArrayList(br.ReadInt32)
         For i As Integer = 1 To Q.Verticals.Capacity
