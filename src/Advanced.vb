@@ -96,6 +96,7 @@ Public Class DarkFly
     ''' the earlier ones.
     ''' </summary>
     Public Sub Move(ByVal R As System.Drawing.RectangleF, ByVal Q As LevelSuite) Implements IMonster.Move
+        internalcounter = (internalcounter + 1) Mod 8
         If done Then
             mr.Offset(-2.0F, 0.0F)
         Else
@@ -336,7 +337,7 @@ Public Class TurnModular
                 internalcounter += 1
                 mr.Offset(vx, 0.0F)
                 ' The turn starts once the player is more than 150 to the right of it.
-                If (R.X - mr.X) > XAZ / 2.0F Then slowing = True
+                If (R.X - mr.X) > XAZ / 2.0F AndAlso goleft Then slowing = True
             End If
         Else
             ' Once it has turned and is 300 or more to the right of the player, its health is
@@ -459,7 +460,7 @@ Public Class SweepModular
                         mr.Offset(0.0F, -1.0F)
                     End If
                 End If
-                If (R.X - mr.X) > XAZ / 2.0F Then slowing = True
+                If (R.X - mr.X) > XAZ / 2.0F AndAlso goleft Then slowing = True
             End If
         Else
             If vx >= 3.5F Then hp = 0
