@@ -124,7 +124,7 @@ Public Class BossOne
         ' This writes four vertices at CI to CI+3, so the array must have room for them. ty picks
         ' a column in a texture 32 frames wide (U runs from ty/32 to (ty+1)/32) and V spans 0 to
         ' 1. Firing frames use column ty + 20.
-        vs(CI) = New CustomVertex.PositionColoredTextured(0.0!, 0.0!, 0.0!, 0, ty / MYHEIGHT, 0.0!)
+        vs(CI) = New CustomVertex.PositionColoredTextured(0.0!, 0.0!, 0.0!, -1, ty / MYHEIGHT, 0.0!)
         vs(CI + 1) = New CustomVertex.PositionColoredTextured(0.0!, rl, 0.0!, -1, ty / MYHEIGHT, 1.0!)
         vs(CI + 2) = New CustomVertex.PositionColoredTextured(rl, 0.0!, 0.0!, -1, (ty + 1.0!) / MYHEIGHT, 0.0!)
         vs(CI + 3) = New CustomVertex.PositionColoredTextured(rl, rl, 0.0!, -1, (ty + 1.0!) / MYHEIGHT, 1.0!)
