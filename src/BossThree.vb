@@ -269,7 +269,7 @@ Public Class BossThree
                 Q.Monsters.Add(New Bullet(mr.X + HALFWIDTH, mr.Y + HALFHEIGHT, -b, -a, 0, 0, 180))
             Case AtkSetThree.SlowWheel
                 If lookleft Then
-                    Q.Monsters.Add(New Corkwheel(mr.X + HALFWIDTH, mr.Y + HALFHEIGHT, 1, -6, 0, 0.5, 320))
+                    Q.Monsters.Add(New Corkwheel(mr.X + HALFWIDTH, mr.Y + HALFHEIGHT, -1, -6, 0, 0.5, 320))
                 Else
                     Q.Monsters.Add(New Corkwheel(mr.X + HALFWIDTH, mr.Y + HALFHEIGHT, 1, -6, 0, 0.5, 320))
                 End If
@@ -316,17 +316,16 @@ Public Class BossThree
                 If lookleft Then
                     goleft = True
                     goright = False
-                    ' Every tick inside this 40-wide X window sets veloc back to JUMPSPEED, so at
-                    ' 2 units per tick the boss keeps rising for up to 20 ticks instead of making
-                    ' a single jump.
-                    If mr.X >= 1040 AndAlso mr.X <= 1080 Then
+                    ' Reaching this 40-wide X window while standing sets veloc to JUMPSPEED once,
+                    ' so the boss makes a single jump.
+                    If mr.X >= 1040 AndAlso mr.X <= 1080 AndAlso Not jumping Then
                         jumping = True
                         veloc = JUMPSPEED
                     End If
                 Else
                     goright = True
                     goleft = False
-                    If mr.X >= 920 AndAlso mr.X <= 960 Then
+                    If mr.X >= 920 AndAlso mr.X <= 960 AndAlso Not jumping Then
                         jumping = True
                         veloc = JUMPSPEED
                     End If
