@@ -199,6 +199,12 @@ Public Class BossTwo
                     Else
                         Q.Monsters.Add(New Aquabullet(atksource.X, atksource.Y, 2, -0.2F * (internalcounter - 2), 0, 0.2, 300))
                     End If
+                Case AtkSetTwo.SlowWave
+                    Dim randradians As Double = 2 * Ri.NextDouble() - 1
+                    Dim rx As Single = Convert.ToSingle(Math.Cos(randradians))
+                    Dim ry As Single = Convert.ToSingle(Math.Sin(randradians))
+                    Q.Monsters.Add(New Bullet(atksource.X, atksource.Y, rx, ry, 0, 0, 600))
+                    Q.Monsters.Add(New Bullet(atksource.X, atksource.Y, -rx, ry, 0, 0, 600))
             End Select
         ElseIf internalcounter = 14 Then
             Select Case atk
@@ -222,6 +228,12 @@ Public Class BossTwo
                     Else
                         Q.Monsters.Add(New Aquabullet(atksource.X, atksource.Y, 2, -0.2F * (internalcounter - 2), 0, 0.2, 300))
                     End If
+                Case AtkSetTwo.SlowWave
+                    Dim randradians As Double = 2 * Ri.NextDouble() - 1
+                    Dim rx As Single = Convert.ToSingle(Math.Cos(randradians))
+                    Dim ry As Single = Convert.ToSingle(Math.Sin(randradians))
+                    Q.Monsters.Add(New Bullet(atksource.X, atksource.Y, rx, ry, 0, 0, 600))
+                    Q.Monsters.Add(New Bullet(atksource.X, atksource.Y, -rx, ry, 0, 0, 600))
             End Select
             'leave as default for spray and wave
         ElseIf internalcounter < 32 Then
