@@ -254,7 +254,7 @@ Public Class BullFrog 'written 10.13.04
                     End If
                 Next
                 For Each D As RectangleF In Q.Walls
-                    If mr.Bottom >= D.Top AndAlso mr.Bottom - vy - 2 <= D.Top Then
+                    If (vy > 0 AndAlso mr.Bottom >= D.Top AndAlso mr.Bottom - vy - 2 <= D.Top) OrElse (vy <= 0 AndAlso mr.Top <= D.Bottom AndAlso mr.Top - vy + 2 >= D.Bottom) Then
                         If mr.Left < D.Right AndAlso mr.Right > D.Left Then
                             ' While not falling, the frog is pushed 2 below the block and vy is
                             ' cleared. That also makes the apex shot fire this frame.
@@ -269,7 +269,7 @@ Public Class BullFrog 'written 10.13.04
                     End If
                 Next
                 For Each D As RectangleF In Q.Extrawalls
-                    If mr.Bottom >= D.Top AndAlso mr.Bottom - vy - 2 <= D.Top Then
+                    If (vy > 0 AndAlso mr.Bottom >= D.Top AndAlso mr.Bottom - vy - 2 <= D.Top) OrElse (vy <= 0 AndAlso mr.Top <= D.Bottom AndAlso mr.Top - vy + 2 >= D.Bottom) Then
                         If mr.Left < D.Right AndAlso mr.Right > D.Left Then
                             If vy > 0 Then
                                 mr.Offset(0, D.Top - mr.Bottom)
@@ -282,7 +282,7 @@ Public Class BullFrog 'written 10.13.04
                     End If
                 Next
                 For Each D As RectangleF In Q.Crates
-                    If mr.Bottom >= D.Top AndAlso mr.Bottom - vy - 2 <= D.Top Then
+                    If (vy > 0 AndAlso mr.Bottom >= D.Top AndAlso mr.Bottom - vy - 2 <= D.Top) OrElse (vy <= 0 AndAlso mr.Top <= D.Bottom AndAlso mr.Top - vy + 2 >= D.Bottom) Then
                         If mr.Left < D.Right AndAlso mr.Right > D.Left Then
                             If vy > 0 Then
                                 mr.Offset(0, D.Top - mr.Bottom)
@@ -295,7 +295,7 @@ Public Class BullFrog 'written 10.13.04
                     End If
                 Next
                 For Each D As RectangleF In Q.EyeBeams
-                    If mr.Bottom >= D.Top AndAlso mr.Bottom - vy - 2 <= D.Top Then
+                    If (vy > 0 AndAlso mr.Bottom >= D.Top AndAlso mr.Bottom - vy - 2 <= D.Top) OrElse (vy <= 0 AndAlso mr.Top <= D.Bottom AndAlso mr.Top - vy + 2 >= D.Bottom) Then
                         If mr.Left < D.Right AndAlso mr.Right > D.Left Then
                             If vy > 0 Then
                                 mr.Offset(0, D.Top - mr.Bottom)
@@ -308,7 +308,7 @@ Public Class BullFrog 'written 10.13.04
                     End If
                 Next
                 For Each D As RectangleF In Q.CrossStays
-                    If mr.Bottom >= D.Top AndAlso mr.Bottom - vy - 2 <= D.Top Then
+                    If (vy > 0 AndAlso mr.Bottom >= D.Top AndAlso mr.Bottom - vy - 2 <= D.Top) OrElse (vy <= 0 AndAlso mr.Top <= D.Bottom AndAlso mr.Top - vy + 2 >= D.Bottom) Then
                         If mr.Left < D.Right AndAlso mr.Right > D.Left Then
                             If vy > 0 Then
                                 mr.Offset(0, D.Top - mr.Bottom)
@@ -321,7 +321,7 @@ Public Class BullFrog 'written 10.13.04
                     End If
                 Next
                 For Each D As RectangleF In Q.Glasses
-                    If mr.Bottom >= D.Top AndAlso mr.Bottom - vy - 2 <= D.Top Then
+                    If (vy > 0 AndAlso mr.Bottom >= D.Top AndAlso mr.Bottom - vy - 2 <= D.Top) OrElse (vy <= 0 AndAlso mr.Top <= D.Bottom AndAlso mr.Top - vy + 2 >= D.Bottom) Then
                         If mr.Left < D.Right AndAlso mr.Right > D.Left Then
                             If vy > 0 Then
                                 mr.Offset(0, D.Top - mr.Bottom)
