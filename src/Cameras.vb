@@ -112,6 +112,8 @@ Public Class RollingCamera
             ElseIf internalcounter = 12 Then
                 Q.Monsters.Add(New Lightball(mr.X + HALFWIDTH, mr.Y + HALFHEIGHT, 8 * xmultiplier, 8 * ymultiplier, 0, 0, 50, Me))
             End If
+        Else
+            If internalcounter >= 24 Then internalcounter = 0
         End If
     End Sub
 #End Region
@@ -260,6 +262,7 @@ Public Class SwivelCamera
         If suppressattack <> 0 Then suppressattack -= 1
         'Attack Lightballs...
         internalcounter += 1
+        If screwed AndAlso internalcounter >= 12 Then internalcounter = 0
         If Not screwed Then
             ' Fires at counts 6 and 12, one Lightball every 6 frames.
             If internalcounter >= 12 Then
