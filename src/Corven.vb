@@ -135,6 +135,7 @@ Public Class Corven
                 If mr.Y <= oy Then
                     state = CorvenStates.Waiting
                     mr.Y = oy
+                    spd = 0
                 End If
         End Select
     End Sub
