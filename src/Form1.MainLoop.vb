@@ -378,7 +378,7 @@ Partial Public Class Form1
             End If
             Me.Text = "DynaVxB Dump"
             System.Windows.Forms.Application.DoEvents()
-            If Q.Mobilewalls.Count > 0 Then DynaVxB.Dispose()
+            If Not DynaVxB Is Nothing Then DynaVxB.Dispose()
             Me.Text = "Xlucent Dump"
             System.Windows.Forms.Application.DoEvents()
             If CBool(Q.Lavas.Count Or Q.Waters.Count Or Q.Glasses.Count) Then Xlucent.Dispose()
