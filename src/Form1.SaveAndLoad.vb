@@ -90,12 +90,13 @@ Partial Public Class Form1
     End Sub
     ''' <summary>
     ''' Reads fields in exactly the order SaveGame writes them, so a field added, removed or moved
-    ''' must change both methods together. A missing file is created empty, and the first
-    ''' ReadBoolean then throws EndOfStreamException.
+    ''' must change both methods together. A missing file throws FileNotFoundException, and a
+    ''' short file makes a read throw EndOfStreamException.
     ''' </summary>
     Private Sub LoadGame(ByVal Filename As String)
-        Dim IM As New FileStream(Filename, FileMode.OpenOrCreate)
+        Dim IM As New FileStream(Filename, FileMode.Open)
         Dim BR As New BinaryReader(IM)
+        Try
         Dim Counter As Integer
         AutoSaveLevel = Filename  ' AutoSave Level
 
@@ -135,8 +136,10 @@ Partial Public Class Form1
         ' this load stay unlocked.
         UpdateUnlockedRows()
 
+        Finally
         BR.Close()
         IM.Close()
+        End Try
     End Sub
 
     ''' <summary>
@@ -172,6 +175,7 @@ Partial Public Class Form1
 
         Dim FS2 As StreamReader = New StreamReader(Application.StartupPath & "\files\ctrls.txt")
         Dim Temp As String
+        Try
 
         Temp = FS2.ReadLine
         UpKey = CType(System.Enum.Parse(GetType(Keys), Temp), Keys)
@@ -200,7 +204,9 @@ Partial Public Class Form1
         Temp = FS2.ReadLine
         BulletNextKey = CType(System.Enum.Parse(GetType(Keys), Temp), Keys)
 
+        Finally
         FS2.Close()
+        End Try
     End Sub
     Private Sub SaveControls()
 
