@@ -534,7 +534,7 @@ Partial Public Class Form1
                 Running = False
 
                 'Enter key pressed.  User wants to load save file
-            ElseIf e.KeyCode = Keys.Enter Then
+            ElseIf e.KeyCode = Keys.Enter AndAlso AllFiles.GetUpperBound(0) >= 0 Then
 
                 'Load game with specified filename
                 LoadGame(Application.StartupPath + "\files\" + Path.GetFileName(AllFiles(Selexion)))
