@@ -1151,6 +1151,8 @@ Partial Public Class Form1
                         End If
                         If Execute Then
                             Player.Shots(x).Flying = False
+                            Dim ShotIndex As Integer = Q.Monsters.IndexOf(Player.Shots(x))
+                            If ShotIndex >= 0 AndAlso ShotIndex < y Then y -= 1
                             Q.Monsters.Remove(Player.Shots(x))
                         End If
                     End If
