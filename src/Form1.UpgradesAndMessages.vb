@@ -585,7 +585,7 @@ Partial Public Class Form1
                 CusText(2) = "This is the highstormshot.  This shoots six"
                 CusText(3) = "bullets: one directly in front of you, and five"
                 CusText(4) = "over your head in a sweeping pattern."
-                CusLines = 4
+                CusLines = 5
                 Delay = 750
             Case 56
                 CusText(1) = ""
