@@ -33,6 +33,12 @@ Partial Public Class Form1
                 Return New AutoSuiteReturn(SuiteReturnType.Wallkick, Wall)
             End If
         Next
+        For Each Wall In Q.FieldFences
+            If Source.IntersectsWith(Wall) Then
+                Source.Offset(Wall.Right - Source.Left, 0)
+                Return New AutoSuiteReturn(SuiteReturnType.Wallkick, Wall)
+            End If
+        Next
         For Each Wall In Q.EyeBeams
             If Source.IntersectsWith(Wall) Then
                 Source.Offset(Wall.Right - Source.Left, 0)
