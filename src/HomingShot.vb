@@ -50,10 +50,10 @@ Public Class HomingShot : Implements IMonster
     Public Sub Move(ByVal R As System.Drawing.RectangleF, ByVal Q As LevelSuite) Implements IMonster.Move
         ' Atan2 gives GoalAng in the range -PI to PI, aimed at the centre of R.
         Dim GoalAng As Single = CSng(Math.Atan2(R.Y + R.Height / 2 - Loc.Y, R.X + R.Width / 2 - Loc.X))
-        ' When Ang exceeds GoalAng by PI or more, turning upward across the PI seam is shorter.
+        ' When Ang and GoalAng differ by PI or more, turning across the PI seam is shorter.
         ' Example: Ang 3.0, GoalAng -3.0, AngSpd 0.1 gives 3.1, then 3.2, which wraps to about
-        ' -3.08.
-        If Ang - GoalAng < PI Then
+        ' -3.08; Ang -3.0, GoalAng 3.0 gives -3.1, then -3.2, which wraps to about 3.08.
+        If Math.Abs(Ang - GoalAng) < PI Then
             ' The heading never rests on GoalAng; it steps by AngSpd every tick and swings around
             ' it.
             If Ang > GoalAng Then
