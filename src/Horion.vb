@@ -87,14 +87,14 @@ Public Class Horion
                 ' tick.
                 mr.Y += 2 * spd
                 For Each Y As RectangleF In Q.Platforms
-                    ' Together the two comparisons require mr.Bottom to equal Y.Top exactly, so a
-                    ' platform ends the drop only when a step lands precisely on its top. The
+                    ' Together the two comparisons require this tick's step to have reached or
+                    ' crossed Y.Top, so a platform ends the drop whenever a step passes its top. The
                     ' lists below use overlap instead.
-                    If mr.Bottom >= Y.Top AndAlso mr.Bottom <= Y.Top AndAlso mr.Left < Y.Right AndAlso _
+                    If mr.Bottom >= Y.Top AndAlso mr.Bottom - 2 * spd <= Y.Top AndAlso mr.Left < Y.Right AndAlso _
                               mr.Right > Y.Left Then
                         state = HoroStates.Rising
                         internalcounter = 0
-                        ' The offset is zero here because the bottom already equals the top.
+                        ' The offset puts the bottom back on the platform's top.
                         mr.Offset(0, Y.Top - mr.Bottom)
                     End If
                 Next
