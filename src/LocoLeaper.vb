@@ -93,50 +93,50 @@ Public Class LocoLeaper
         If attacking Then
             If jumping Then
                 ' The horizontal step is resolved before the vertical one, so the landing tests
-                ' see the corrected X. Any overlap snaps the left edge to the blocker's right edge
+                ' see the corrected X. Any overlap snaps the leaper back to the blocker's near edge
                 ' and clears goingleft, whichever way the leap was heading, so the next landing
                 ' ends the attack.
                 mr.X += vx
                 Dim Wall As System.Drawing.RectangleF
                 For Each Wall In Q.Walls
                     If mr.IntersectsWith(Wall) Then
-                        mr.Offset(Wall.Right - mr.Left, 0)
+                        If vx > 0 Then mr.Offset(Wall.Left - mr.Right, 0) Else mr.Offset(Wall.Right - mr.Left, 0)
                         goingleft = False
                     End If
                 Next
                 For Each Wall In Q.Extrawalls
                     If mr.IntersectsWith(Wall) Then
-                        mr.Offset(Wall.Right - mr.Left, 0)
+                        If vx > 0 Then mr.Offset(Wall.Left - mr.Right, 0) Else mr.Offset(Wall.Right - mr.Left, 0)
                         goingleft = False
                     End If
                 Next
                 For Each Wall In Q.Crates
                     If mr.IntersectsWith(Wall) Then
-                        mr.Offset(Wall.Right - mr.Left, 0)
+                        If vx > 0 Then mr.Offset(Wall.Left - mr.Right, 0) Else mr.Offset(Wall.Right - mr.Left, 0)
                         goingleft = False
                     End If
                 Next
                 For Each Wall In Q.Glasses
                     If mr.IntersectsWith(Wall) Then
-                        mr.Offset(Wall.Right - mr.Left, 0)
+                        If vx > 0 Then mr.Offset(Wall.Left - mr.Right, 0) Else mr.Offset(Wall.Right - mr.Left, 0)
                         goingleft = False
                     End If
                 Next
                 For Each Wall In q.EyeBeams
                     If mr.IntersectsWith(Wall) Then
-                        mr.Offset(Wall.Right - mr.Left, 0)
+                        If vx > 0 Then mr.Offset(Wall.Left - mr.Right, 0) Else mr.Offset(Wall.Right - mr.Left, 0)
                         goingleft = False
                     End If
                 Next
                 For Each Wall In q.CrossStays
                     If mr.IntersectsWith(Wall) Then
-                        mr.Offset(Wall.Right - mr.Left, 0)
+                        If vx > 0 Then mr.Offset(Wall.Left - mr.Right, 0) Else mr.Offset(Wall.Right - mr.Left, 0)
                         goingleft = False
                     End If
                 Next
                 For Each Wall In q.Groundwalls
                     If mr.IntersectsWith(Wall) Then
-                        mr.Offset(Wall.Right - mr.Left, 0)
+                        If vx > 0 Then mr.Offset(Wall.Left - mr.Right, 0) Else mr.Offset(Wall.Right - mr.Left, 0)
                         goingleft = False
                     End If
                 Next
@@ -144,13 +144,13 @@ Public Class LocoLeaper
                 ' them.
                 For Each Opener As OpenerSwitch In Q.RTDs
                     If mr.IntersectsWith(Opener.Gate) Then
-                        mr.Offset(Opener.Gate.Right - mr.Left, 0)
+                        If vx > 0 Then mr.Offset(Opener.Gate.Left - mr.Right, 0) Else mr.Offset(Opener.Gate.Right - mr.Left, 0)
                         goingleft = False
                     End If
                 Next
                 For Each Opener As OpenerSwitch In Q.Pneumos
                     If mr.IntersectsWith(Opener.Gate) Then
-                        mr.Offset(Opener.Gate.Right - mr.Left, 0)
+                        If vx > 0 Then mr.Offset(Opener.Gate.Left - mr.Right, 0) Else mr.Offset(Opener.Gate.Right - mr.Left, 0)
                         goingleft = False
                     End If
                 Next
@@ -159,7 +159,7 @@ Public Class LocoLeaper
                 mr.Y += vy
                 vy += 0.5F
                 For Each Platform As RectangleF In Q.Platforms
-                    ' A block catches the leaper only if its bottom crossed the block's top this
+                    ' A platform catches the leaper only if its bottom crossed the platform's top this
                     ' frame. vy already holds next frame's speed, so mr.Bottom - vy - 2 is the
                     ' previous bottom minus 2.5, which gives 2.5 units of slack. Platforms and
                     ' ground walls land it whatever the sign of vy.
@@ -171,7 +171,7 @@ Public Class LocoLeaper
                     End If
                 Next
                 For Each Platform As RectangleF In Q.Walls
-                    If mr.Bottom >= Platform.Top AndAlso mr.Bottom - vy - 2 <= Platform.Top Then
+                    If (vy > 0 AndAlso mr.Bottom >= Platform.Top AndAlso mr.Bottom - vy - 2 <= Platform.Top) OrElse (vy <= 0 AndAlso mr.Top <= Platform.Bottom AndAlso mr.Top - vy + 2 >= Platform.Bottom) Then
                         If mr.Left < Platform.Right AndAlso mr.Right > Platform.Left Then
                             ' Falling onto the block lands on its top. Otherwise the top edge is
                             ' set 2 below the block's bottom and vy becomes 0, so the shot check
@@ -187,7 +187,7 @@ Public Class LocoLeaper
                     End If
                 Next
                 For Each Platform As RectangleF In Q.Extrawalls
-                    If mr.Bottom >= Platform.Top AndAlso mr.Bottom - vy - 2 <= Platform.Top Then
+                    If (vy > 0 AndAlso mr.Bottom >= Platform.Top AndAlso mr.Bottom - vy - 2 <= Platform.Top) OrElse (vy <= 0 AndAlso mr.Top <= Platform.Bottom AndAlso mr.Top - vy + 2 >= Platform.Bottom) Then
                         If mr.Left < Platform.Right AndAlso mr.Right > Platform.Left Then
                             If vy > 0 Then
                                 mr.Offset(0, Platform.Top - mr.Bottom)
@@ -200,7 +200,7 @@ Public Class LocoLeaper
                     End If
                 Next
                 For Each Platform As RectangleF In Q.Crates
-                    If mr.Bottom >= Platform.Top AndAlso mr.Bottom - vy - 2 <= Platform.Top Then
+                    If (vy > 0 AndAlso mr.Bottom >= Platform.Top AndAlso mr.Bottom - vy - 2 <= Platform.Top) OrElse (vy <= 0 AndAlso mr.Top <= Platform.Bottom AndAlso mr.Top - vy + 2 >= Platform.Bottom) Then
                         If mr.Left < Platform.Right AndAlso mr.Right > Platform.Left Then
                             If vy > 0 Then
                                 mr.Offset(0, Platform.Top - mr.Bottom)
@@ -221,7 +221,7 @@ Public Class LocoLeaper
                     End If
                 Next
                 For Each Wall In q.EyeBeams
-                    If mr.Bottom >= Wall.Top AndAlso mr.Bottom - vy - 2 <= Wall.Top Then
+                    If (vy > 0 AndAlso mr.Bottom >= Wall.Top AndAlso mr.Bottom - vy - 2 <= Wall.Top) OrElse (vy <= 0 AndAlso mr.Top <= Wall.Bottom AndAlso mr.Top - vy + 2 >= Wall.Bottom) Then
                         If mr.Left < Wall.Right AndAlso mr.Right > Wall.Left Then
                             If vy > 0 Then
                                 mr.Offset(0, Wall.Top - mr.Bottom)
@@ -234,7 +234,7 @@ Public Class LocoLeaper
                     End If
                 Next
                 For Each Wall In q.CrossStays
-                    If mr.Bottom >= Wall.Top AndAlso mr.Bottom - vy - 2 <= Wall.Top Then
+                    If (vy > 0 AndAlso mr.Bottom >= Wall.Top AndAlso mr.Bottom - vy - 2 <= Wall.Top) OrElse (vy <= 0 AndAlso mr.Top <= Wall.Bottom AndAlso mr.Top - vy + 2 >= Wall.Bottom) Then
                         If mr.Left < Wall.Right AndAlso mr.Right > Wall.Left Then
                             If vy > 0 Then
                                 mr.Offset(0, Wall.Top - mr.Bottom)
@@ -247,7 +247,7 @@ Public Class LocoLeaper
                     End If
                 Next
                 For Each Wall In q.Glasses
-                    If mr.Bottom >= Wall.Top AndAlso mr.Bottom - vy - 2 <= Wall.Top Then
+                    If (vy > 0 AndAlso mr.Bottom >= Wall.Top AndAlso mr.Bottom - vy - 2 <= Wall.Top) OrElse (vy <= 0 AndAlso mr.Top <= Wall.Bottom AndAlso mr.Top - vy + 2 >= Wall.Bottom) Then
                         If mr.Left < Wall.Right AndAlso mr.Right > Wall.Left Then
                             If vy > 0 Then
                                 mr.Offset(0, Wall.Top - mr.Bottom)
