@@ -45,7 +45,7 @@ Public Class IcyStep : Implements IMonster
     Public Sub New(ByVal SourceRect As RectangleF, ByVal LeftOffset As Integer, _
         ByVal MovingLeft As Boolean, ByVal Speed As Single)
 
-        mr = New RectangleF(SourceRect.Left + LeftOffset, SourceRect.Top - 24, _
+        mr = New RectangleF(SourceRect.Left + LeftOffset, SourceRect.Top - MYHEIGHT, _
             MYWIDTH, MYHEIGHT)
         le = SourceRect.Left : re = SourceRect.Right
         goingleft = MovingLeft
