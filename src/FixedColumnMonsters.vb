@@ -19,7 +19,7 @@ Public Class Dispatch
 
     Public Sub New(ByVal SourceRect As RectangleF, ByVal LeftOffset As Single)
         ' The body rests on SourceRect's top edge, shifted right by LeftOffset.
-        mr = New RectangleF(SourceRect.Left + LeftOffset, SourceRect.Top - MYWIDTH, MYWIDTH, MYHEIGHT)
+        mr = New RectangleF(SourceRect.Left + LeftOffset, SourceRect.Top - MYHEIGHT, MYWIDTH, MYHEIGHT)
         hp = 3
     End Sub
 
