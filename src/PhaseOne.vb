@@ -185,7 +185,7 @@ Public Class PhaseOne
                     goright = True
                     goleft = False
                     lookleft = False
-                    If mr.Left < PT3 AndAlso jumping = False Then
+                    If mr.Left > PT3 AndAlso jumping = False Then
                         jumping = True
                         veloc = JUMPSPEED
                     End If
@@ -203,7 +203,10 @@ Public Class PhaseOne
                 goright = False
                 hitwaitingtime += 1
             End If
-            If hitwaitingtime >= HITWAITLENGTH Then recentlyhit = False
+            If hitwaitingtime >= HITWAITLENGTH Then
+                recentlyhit = False
+                hitwaitingtime = 0
+            End If
         Else
             If lookleft Then
                 goleft = True
