@@ -392,7 +392,7 @@ Public Class PhaseTwo
                 Dim Xd As Single = R.X + 8 - mr.X - 64.0!
                 Dim Yd As Single = R.Y + 8 - mr.Y - MYWIDTH
                 Dim L As Double = Math.Atan2(Yd, Xd)
-                Q.Monsters.Add(New Corkwheel(mr.X + 64.0!, mr.Y + MYWIDTH, 6.0! * Math.Cos(L + 0.1), 6.0! * Math.Sin(L + 0.1), 0.0!, 0.0!, 350))
+                Q.Monsters.Add(New Corkwheel(mr.X + 64.0!, mr.Y + MYWIDTH, 6.0! * Math.Cos(L - 0.1), 6.0! * Math.Sin(L - 0.1), 0.0!, 0.0!, 350))
             ElseIf internalcounter = 160 Then
                 Dim Xd As Single = R.X + 8 - mr.X - 64.0!
                 Dim Yd As Single = R.Y + 8 - mr.Y - MYWIDTH
