@@ -78,7 +78,7 @@ Namespace Project3
                         vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, Color.White.ToArgb, 0.0F, 0)
                         vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2 * sizemult, 0, Color.White.ToArgb, 0.0F, 0.5F)
                         vs(CI + 2) = New CustomVertex.PositionColoredTextured(2 * sizemult, 0, 0, Color.White.ToArgb, 0.25F, 0)
-                        vs(CI + 3) = New CustomVertex.PositionColoredTextured(2 * sizemult, 2 * sizemult, 0, Color.White.ToArgb, 0.25F, 1)
+                        vs(CI + 3) = New CustomVertex.PositionColoredTextured(2 * sizemult, 2 * sizemult, 0, Color.White.ToArgb, 0.25F, 0.5F)
 
                     Case 1 'Low Height, charge
                         vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, Color.White.ToArgb, 0.25F, 0)
