@@ -261,6 +261,8 @@ Public Class StoneBullet
   ' uses this frame's position.
   mr.X = Loc.X - HALFWIDTH
   mr.Y = Loc.Y - HALFHEIGHT
+  mr.Width = MYWIDTH
+  mr.Height = MYHEIGHT
   Dim r1 As RectangleF
   ' Obstacles are tested against the centre point only, so the box can overlap an obstacle by up
   ' to 6 units before it counts as a crash.
@@ -333,6 +335,7 @@ Public Class StoneBullet
    ' The box is re-centred so hits this frame use the backed-up position.
    mr.X = Loc.X - HALFWIDTH
    mr.Y = Loc.Y - HALFHEIGHT
+   crashed = False
   End If
  End Sub
  Public Overrides Function IntersectsWith(ByVal R As RectangleF) As Boolean
@@ -438,6 +441,7 @@ Public Class SelfStoneBullet
    Accel.Y = 0.5
    mr.X = Loc.X - HALFWIDTH
    mr.Y = Loc.Y - HALFHEIGHT
+   crashed = False
   End If
  End Sub
  Public Overrides Function IntersectsWith(ByVal R As RectangleF) As Boolean
