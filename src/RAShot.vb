@@ -22,13 +22,13 @@ Public Class RAShot : Inherits Bullet
         ' Veloc.X -2 gives vertical speed 2.
         If Loc.X > R.Left AndAlso Loc.X < R.Right Then
             If Veloc.X >= 0 Then
-                If R.Top > Loc.X Then
+                If R.Top < Loc.Y Then
                     Q.Monsters.Add(New Bullet(Loc.X, Loc.Y, 0, -Veloc.X, 0, 0, Timeout))
                 Else
                     Q.Monsters.Add(New Bullet(Loc.X, Loc.Y, 0, Veloc.X, 0, 0, Timeout))
                 End If
             Else
-                If R.Top > Loc.X Then
+                If R.Top < Loc.Y Then
                     Q.Monsters.Add(New Bullet(Loc.X, Loc.Y, 0, Veloc.X, 0, 0, Timeout))
                 Else
                     Q.Monsters.Add(New Bullet(Loc.X, Loc.Y, 0, -Veloc.X, 0, 0, Timeout))
