@@ -260,8 +260,8 @@ Public Class Springalaru
         ' The idle frame is the cell at u 0.75 to 1.0, v 0 to 0.5.
         If zipctr = 0 Then
             vs(CI) = New CustomVertex.PositionColoredTextured(0, 0, 0, Color.White.ToArgb, 0.75, 0.0)
-            vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, Color.White.ToArgb, 1.0, 0.0)
-            vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, Color.White.ToArgb, 0.75, 0.5)
+            vs(CI + 1) = New CustomVertex.PositionColoredTextured(0, 2, 0, Color.White.ToArgb, 0.75, 0.5)
+            vs(CI + 2) = New CustomVertex.PositionColoredTextured(2, 0, 0, Color.White.ToArgb, 1.0, 0.0)
             vs(CI + 3) = New CustomVertex.PositionColoredTextured(2, 2, 0, Color.White.ToArgb, 1.0, 0.5)
         Else
             Dim T, T2 As Single
