@@ -158,19 +158,20 @@ Public Class Lightball : Implements IMonster
         Loc.Y += Veloc.Y
         Timeout -= 1 'since the movement has a timer, there it is!
         Dim I As Integer = 0
-        Dim XR, XR2, RTDR, PX As RectangleF
+        Dim XR, XR2, RTDR, PNR, PX As RectangleF
         Dim RTDLoc As RectangleF
         For I = 0 To Math.Max(Math.Max(Math.Max(Math.Max(Q.Walls.Count, Q.Extrawalls.Count), Q.Crates.Count), Q.RTDs.Count), Q.Pneumos.Count)
             If I < Q.Walls.Count Then XR = Q.Walls(I) Else XR = RectangleF.Empty
             If I < Q.Extrawalls.Count Then XR2 = Q.Extrawalls(I) Else XR2 = RectangleF.Empty
             If I < Q.Crates.Count Then PX = Q.Crates(I) Else PX = RectangleF.Empty
             If I < Q.RTDs.Count Then RTDR = CType(Q.RTDs(I), OpenerSwitch).Gate Else RTDR = RectangleF.Empty
-            If I < Q.Pneumos.Count Then RTDR = CType(Q.Pneumos(I), OpenerSwitch).Gate Else RTDR = RectangleF.Empty
+            If I < Q.RTDs.Count Then RTDLoc = CType(Q.RTDs(I), OpenerSwitch).Switch Else RTDLoc = RectangleF.Empty
+            If I < Q.Pneumos.Count Then PNR = CType(Q.Pneumos(I), OpenerSwitch).Gate Else PNR = RectangleF.Empty
             ' Any branch that matches falls through to the attenuate line below. Only the Else
             ' branch skips it and keeps the ball alive.
             If XR.Contains(Loc) OrElse XR2.Contains(Loc) Then ''crashed with a wall
             ElseIf PX.Contains(Loc) Then ''crashed with a crate
-            ElseIf RTDR.Contains(Loc) Then 'crashed with an RTD Gate
+            ElseIf RTDR.Contains(Loc) OrElse PNR.Contains(Loc) Then 'crashed with an RTD or Pneumo Gate
             ElseIf RTDLoc.Contains(Loc) Then 'crashed with a Switch resting on an RTD
             Else ' continue on! they did not crash
                 Continue For 'slightly cheaper than a 'GoTo'
