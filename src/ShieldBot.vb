@@ -126,12 +126,13 @@ Public Class ShieldBot
                 End If
             Else
                 ' A wall rising through the surface blocks the walk: its left edge inside the
-                ' range cuts the right end, and its right edge inside the range cuts the left end.
+                ' range, right of the bot's centre, cuts the right end, and its right edge inside
+                ' the range, left of the bot's centre, cuts the left end.
                 If R.Top < Surf AndAlso R.Bottom > Surf Then
-                    If R.Left > rr.Left AndAlso R.Left < rr.Right Then
+                    If R.Left > rr.Left AndAlso R.Left < rr.Right AndAlso R.Left >= mr.Left + mr.Width / 2 Then
                         rr = RectangleF.FromLTRB(rr.Left, rr.Top, R.Left, rr.Bottom)
                     End If
-                    If R.Right > rr.Left AndAlso R.Right < rr.Right Then
+                    If R.Right > rr.Left AndAlso R.Right < rr.Right AndAlso R.Right <= mr.Left + mr.Width / 2 Then
                         rr = RectangleF.FromLTRB(R.Right, rr.Top, rr.Right, rr.Bottom)
                     End If
                 End If
