@@ -26,7 +26,9 @@ Namespace Project3
         ''' This replaces whatever buffer is in the slot with a newly loaded one.
         ''' </summary>
         Public Sub PlayWave(ByVal Filename As String, ByVal Trxnum As Integer, ByVal PlayBool As Boolean)
+            If Trx(Trxnum) IsNot Nothing Then Trx(Trxnum).Dispose()
             Trx(Trxnum) = New Microsoft.DirectX.DirectSound.SecondaryBuffer(Filename, DS)
+            Trx(Trxnum).Volume = (WaveVol - 100) * 100
             If PlayBool = True Then Trx(Trxnum).Play(0, Microsoft.DirectX.DirectSound.BufferPlayFlags.Default)
         End Sub
         ''' <summary>
@@ -45,7 +47,9 @@ Namespace Project3
             End Try
         End Sub
         Public Sub PlayWaveLoop(ByVal Filename As String, ByVal Trxnum As Integer, ByVal PlayBool As Boolean)
+            If Trx(Trxnum) IsNot Nothing Then Trx(Trxnum).Stop() : Trx(Trxnum).Dispose()
             Trx(Trxnum) = New Microsoft.DirectX.DirectSound.SecondaryBuffer(Filename, DS)
+            Trx(Trxnum).Volume = (WaveVol - 100) * 100
             If PlayBool = True Then Trx(Trxnum).Play(0, Microsoft.DirectX.DirectSound.BufferPlayFlags.Looping)
         End Sub
         ''' <summary>
@@ -70,7 +74,7 @@ Namespace Project3
                     Mfn = Filename
                     Call SetMusicVolume(MusicVol)
                 Else
-                    If Bbx.Playing = False Then Bbx.Open(Filename, True)
+                    If Bbx.Playing = False Then Bbx.Open(Filename, True) : Mfn = Filename
                 End If
             End If
             Return CP
@@ -90,6 +94,7 @@ Namespace Project3
                 Else
                     If Bbx.Playing = False Then
                         Bbx.Open(Filename, False)
+                        Mfn = Filename
                         Bbx.CurrentPosition = StartAt
                         Bbx.Play()
                     End If

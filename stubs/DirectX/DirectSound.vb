@@ -28,6 +28,9 @@ Namespace Microsoft.DirectX.DirectSound
         End Sub
         Public Sub SetCurrentPosition(ByVal newPosition As Integer)
         End Sub
+        Public Sub Dispose()
+            Playing = False
+        End Sub
     End Class
 
 End Namespace
