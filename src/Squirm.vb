@@ -37,9 +37,8 @@ Public Class Squirm
     End Sub
 
     Public Function Dead() As Boolean Implements IMonster.Dead
-        ' Removal depends only on position, once the right edge passes x = 0. hp is not consulted
-        ' here.
-        Return mr.Right < 0   ' Dies only when it's out of bounds
+        ' Removal happens once the right edge passes x = 0, or once hp runs out.
+        Return mr.Right < 0 OrElse hp <= 0   ' Dies when out of bounds or out of hp
     End Function
 
     Public Sub Draw(ByRef vs() As Microsoft.DirectX.Direct3D.CustomVertex.PositionColoredTextured, ByVal CI As Integer) Implements IMonster.Draw
