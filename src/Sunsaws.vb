@@ -217,6 +217,15 @@ Namespace Project3
                                 End If
                             End If
                         Next
+                        ' Ice is landed on the same way as platforms, only from above.
+                        For Each Rec In Q.Ices
+                            If mr.Bottom >= Rec.Top AndAlso mr.Bottom - fallspeed - 1.2F <= Rec.Top Then
+                                If mr.Left < Rec.Right AndAlso mr.Right > Rec.Left Then
+                                    falling = False : fallspeed = 0.0F : le = Rec.Left : re = Rec.Right
+                                    mr.Offset(0.0F, Rec.Top - mr.Bottom)
+                                End If
+                            End If
+                        Next
                         ' Solid blocks stop a fall on whatever side they are met. The box is set
                         ' on their top and their edges become the new patrol limits.
                         For Each Rec In Q.Walls
@@ -269,14 +278,14 @@ Namespace Project3
                     ' After passing the player it keeps drifting the same way until
                     ' internalcounter reaches 50, then turns.
                     If delayactive Then
-                        If internalcounter = 50 Then goingleft = False
+                        If internalcounter = 50 Then goingleft = False : delayactive = False
                     ElseIf R.Left > mr.Left Then
                         delayactive = True : internalcounter = 0
                     End If
                 Else
                     mr.Offset(1.0F, 0.0F)
                     If delayactive Then
-                        If internalcounter = 50 Then goingleft = True
+                        If internalcounter = 50 Then goingleft = True : delayactive = False
                     ElseIf R.Left < mr.Left Then
                         delayactive = True : internalcounter = 0
                     End If
