@@ -259,7 +259,7 @@ Public Class BookooLeap
                     End If
                 Next
                 For Each RR As RectangleF In Q.Walls
-                    If mr.Bottom >= RR.Top AndAlso mr.Bottom - vy - 2.0F <= RR.Top Then
+                    If (vy > 0.0F AndAlso mr.Bottom >= RR.Top AndAlso mr.Bottom - vy - 2.0F <= RR.Top) OrElse (vy <= 0.0F AndAlso mr.Top <= RR.Bottom AndAlso mr.Top - vy + 2.0F >= RR.Bottom) Then
                         If mr.Left < RR.Right AndAlso mr.Right > RR.Left Then
                             ' Only a falling body lands on these blocks; a rising one is pushed 2
                             ' units below the block and loses its upward speed.
@@ -274,7 +274,7 @@ Public Class BookooLeap
                     End If
                 Next
                 For Each RR As RectangleF In Q.Extrawalls
-                    If mr.Bottom >= RR.Top AndAlso mr.Bottom - vy - 2.0F <= RR.Top Then
+                    If (vy > 0.0F AndAlso mr.Bottom >= RR.Top AndAlso mr.Bottom - vy - 2.0F <= RR.Top) OrElse (vy <= 0.0F AndAlso mr.Top <= RR.Bottom AndAlso mr.Top - vy + 2.0F >= RR.Bottom) Then
                         If mr.Left < RR.Right AndAlso mr.Right > RR.Left Then
                             If vy > 0.0F Then
                                 mr.Offset(0, RR.Top - mr.Bottom)
@@ -287,7 +287,7 @@ Public Class BookooLeap
                     End If
                 Next
                 For Each RR As RectangleF In Q.Crates
-                    If mr.Bottom >= RR.Top AndAlso mr.Bottom - vy - 2.0F <= RR.Top Then
+                    If (vy > 0.0F AndAlso mr.Bottom >= RR.Top AndAlso mr.Bottom - vy - 2.0F <= RR.Top) OrElse (vy <= 0.0F AndAlso mr.Top <= RR.Bottom AndAlso mr.Top - vy + 2.0F >= RR.Bottom) Then
                         If mr.Left < RR.Right AndAlso mr.Right > RR.Left Then
                             If vy > 0.0F Then
                                 mr.Offset(0, RR.Top - mr.Bottom)
@@ -300,7 +300,7 @@ Public Class BookooLeap
                     End If
                 Next
                 For Each RR As RectangleF In Q.EyeBeams
-                    If mr.Bottom >= RR.Top AndAlso mr.Bottom - vy - 2.0F <= RR.Top Then
+                    If (vy > 0.0F AndAlso mr.Bottom >= RR.Top AndAlso mr.Bottom - vy - 2.0F <= RR.Top) OrElse (vy <= 0.0F AndAlso mr.Top <= RR.Bottom AndAlso mr.Top - vy + 2.0F >= RR.Bottom) Then
                         If mr.Left < RR.Right AndAlso mr.Right > RR.Left Then
                             If vy > 0.0F Then
                                 mr.Offset(0, RR.Top - mr.Bottom)
@@ -313,7 +313,7 @@ Public Class BookooLeap
                     End If
                 Next
                 For Each RR As RectangleF In Q.CrossStays
-                    If mr.Bottom >= RR.Top AndAlso mr.Bottom - vy - 2.0F <= RR.Top Then
+                    If (vy > 0.0F AndAlso mr.Bottom >= RR.Top AndAlso mr.Bottom - vy - 2.0F <= RR.Top) OrElse (vy <= 0.0F AndAlso mr.Top <= RR.Bottom AndAlso mr.Top - vy + 2.0F >= RR.Bottom) Then
                         If mr.Left < RR.Right AndAlso mr.Right > RR.Left Then
                             If vy > 0.0F Then
                                 mr.Offset(0, RR.Top - mr.Bottom)
@@ -334,7 +334,7 @@ Public Class BookooLeap
                     End If
                 Next
                 For Each RR As RectangleF In Q.Glasses
-                    If mr.Bottom >= RR.Top AndAlso mr.Bottom - vy - 2.0F <= RR.Top Then
+                    If (vy > 0.0F AndAlso mr.Bottom >= RR.Top AndAlso mr.Bottom - vy - 2.0F <= RR.Top) OrElse (vy <= 0.0F AndAlso mr.Top <= RR.Bottom AndAlso mr.Top - vy + 2.0F >= RR.Bottom) Then
                         If mr.Left < RR.Right AndAlso mr.Right > RR.Left Then
                             If vy > 0.0F Then
                                 mr.Offset(0, RR.Top - mr.Bottom)
