@@ -104,7 +104,7 @@ Public Class Frogetu
                 End If
             Next
             For Each B As RectangleF In Q.Walls
-                If mr.Bottom >= B.Top AndAlso mr.Bottom - vy - 2.0F <= B.Top Then
+                If (vy > 0.0F AndAlso mr.Bottom >= B.Top AndAlso mr.Bottom - vy - 2.0F <= B.Top) OrElse (vy <= 0.0F AndAlso mr.Top <= B.Bottom AndAlso mr.Top - vy + 2.0F >= B.Bottom) Then
                     If mr.Left < B.Right AndAlso mr.Right > B.Left Then
                         If vy > 0.0F Then
                             mr.Offset(0.0F, B.Top - mr.Bottom)
@@ -119,7 +119,7 @@ Public Class Frogetu
                 End If
             Next
             For Each B As RectangleF In Q.Extrawalls
-                If mr.Bottom >= B.Top AndAlso mr.Bottom - vy - 2.0F <= B.Top Then
+                If (vy > 0.0F AndAlso mr.Bottom >= B.Top AndAlso mr.Bottom - vy - 2.0F <= B.Top) OrElse (vy <= 0.0F AndAlso mr.Top <= B.Bottom AndAlso mr.Top - vy + 2.0F >= B.Bottom) Then
                     If mr.Left < B.Right AndAlso mr.Right > B.Left Then
                         If vy > 0.0F Then
                             mr.Offset(0.0F, B.Top - mr.Bottom)
@@ -132,7 +132,7 @@ Public Class Frogetu
                 End If
             Next
             For Each B As RectangleF In Q.Crates
-                If mr.Bottom >= B.Top AndAlso mr.Bottom - vy - 2.0F <= B.Top Then
+                If (vy > 0.0F AndAlso mr.Bottom >= B.Top AndAlso mr.Bottom - vy - 2.0F <= B.Top) OrElse (vy <= 0.0F AndAlso mr.Top <= B.Bottom AndAlso mr.Top - vy + 2.0F >= B.Bottom) Then
                     If mr.Left < B.Right AndAlso mr.Right > B.Left Then
                         If vy > 0.0F Then
                             mr.Offset(0.0F, B.Top - mr.Bottom)
@@ -153,7 +153,7 @@ Public Class Frogetu
                 End If
             Next
             For Each B As RectangleF In Q.EyeBeams
-                If mr.Bottom >= B.Top AndAlso mr.Bottom - vy - 2.0F <= B.Top Then
+                If (vy > 0.0F AndAlso mr.Bottom >= B.Top AndAlso mr.Bottom - vy - 2.0F <= B.Top) OrElse (vy <= 0.0F AndAlso mr.Top <= B.Bottom AndAlso mr.Top - vy + 2.0F >= B.Bottom) Then
                     If mr.Left < B.Right AndAlso mr.Right > B.Left Then
                         If vy > 0.0F Then
                             mr.Offset(0.0F, B.Top - mr.Bottom)
@@ -166,7 +166,7 @@ Public Class Frogetu
                 End If
             Next
             For Each B As RectangleF In Q.CrossStays
-                If mr.Bottom >= B.Top AndAlso mr.Bottom - vy - 2.0F <= B.Top Then
+                If (vy > 0.0F AndAlso mr.Bottom >= B.Top AndAlso mr.Bottom - vy - 2.0F <= B.Top) OrElse (vy <= 0.0F AndAlso mr.Top <= B.Bottom AndAlso mr.Top - vy + 2.0F >= B.Bottom) Then
                     If mr.Left < B.Right AndAlso mr.Right > B.Left Then
                         If vy > 0.0F Then
                             mr.Offset(0.0F, B.Top - mr.Bottom)
@@ -179,7 +179,7 @@ Public Class Frogetu
                 End If
             Next
             For Each B As RectangleF In Q.Glasses
-                If mr.Bottom >= B.Top AndAlso mr.Bottom - vy - 2.0F <= B.Top Then
+                If (vy > 0.0F AndAlso mr.Bottom >= B.Top AndAlso mr.Bottom - vy - 2.0F <= B.Top) OrElse (vy <= 0.0F AndAlso mr.Top <= B.Bottom AndAlso mr.Top - vy + 2.0F >= B.Bottom) Then
                     If mr.Left < B.Right AndAlso mr.Right > B.Left Then
                         If vy > 0.0F Then
                             mr.Offset(0.0F, B.Top - mr.Bottom)
