@@ -192,6 +192,28 @@ Public Class ShootingTests
     End Sub
 
     <Fact>
+    Public Sub LoadWithNoSavesStaysOnTheLoadScreen()
+        Dim Aside As String = IO.Path.Combine(IO.Path.GetTempPath(), "NoSaves"), Seen As New List(Of String)
+        IO.Directory.CreateDirectory(Aside)
+        For Each F As String In IO.Directory.GetFiles(GameRun.FilesDir, "*.pft")
+            IO.File.Move(F, IO.Path.Combine(Aside, IO.Path.GetFileName(F)))
+        Next
+        Try
+            GameRun.RunSteps(AddressOf GameRun.SkipToTitle, Function(R) R.Press(Keys.Down, Keys.Enter), Function(R) R.Mode = "LoadScreen",
+                Function(R)
+                    R.Press(Keys.Enter) : Seen.Add(R.Mode)
+                    R.Press(Keys.Down, Keys.Enter) : Seen.Add(R.Mode)
+                    Return True
+                End Function)
+        Finally
+            For Each F As String In IO.Directory.GetFiles(Aside)
+                IO.File.Move(F, IO.Path.Combine(GameRun.FilesDir, IO.Path.GetFileName(F)))
+            Next
+        End Try
+        Assert.Equal(New String() {"LoadScreen", "LoadScreen"}, Seen)
+    End Sub
+
+    <Fact>
     Public Sub AmmoUpAddsASlotTheNextVolleyUses()
         Dim Seen As New List(Of Object)
         GameRun.RunSteps(InPlay(
@@ -269,5 +291,28 @@ Public Class ShootingTests
         G.Call("NewShot")
         Assert.Equal(0, G.Monsters.Count)
         Assert.Equal(0, Shots(G).Count(Function(S) S.Flying))
+    End Sub
+
+    ''' <summary>
+    ''' A right-angle shot passing over the player turns down at it; a homing shot heading left just
+    ''' above the -PI seam, with the player left of it and lower, turns across the seam to it.
+    ''' </summary>
+    <Fact>
+    Public Sub MonsterShotsTurnTowardThePlayer()
+        Dim Turned As Project3.Bullet = Nothing, T0 As Integer
+        Dim Homing As New Project3.HomingShot(316, 464, 1, 0.1F, 300) With {.Ang = -3.0F}
+        GameRun.RunSteps(InPlay(
+            Function(R)
+                R.Monsters.Add(New Project3.RAShot(60, 400, 4, 0, 0, 0, 100))
+                R.Monsters.Add(Homing)
+                T0 = CInt(R("Tick"))
+                Return True
+            End Function,
+            Function(R)
+                If Turned Is Nothing Then Turned = R.Monsters.OfType(Of Project3.Bullet)().FirstOrDefault(Function(B) B.GetType() Is GetType(Project3.Bullet))
+                Return Turned IsNot Nothing AndAlso CInt(R("Tick")) > T0 + 10
+            End Function))
+        Assert.True(Turned.Veloc.Y > 0, "turned up")
+        Assert.True(Math.Cos(Homing.Ang) < -0.95, "heading " & Homing.Ang)
     End Sub
 End Class
