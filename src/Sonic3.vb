@@ -28,7 +28,7 @@ Namespace Project3
         Public Sub PlayWave(ByVal Filename As String, ByVal Trxnum As Integer, ByVal PlayBool As Boolean)
             If Trx(Trxnum) IsNot Nothing Then Trx(Trxnum).Dispose()
             Trx(Trxnum) = New Microsoft.DirectX.DirectSound.SecondaryBuffer(Filename, DS)
-            Trx(Trxnum).Volume = (WaveVol - 100) * 100
+            Call SetWaveVolume(WaveVol)
             If PlayBool = True Then Trx(Trxnum).Play(0, Microsoft.DirectX.DirectSound.BufferPlayFlags.Default)
         End Sub
         ''' <summary>
@@ -47,9 +47,9 @@ Namespace Project3
             End Try
         End Sub
         Public Sub PlayWaveLoop(ByVal Filename As String, ByVal Trxnum As Integer, ByVal PlayBool As Boolean)
-            If Trx(Trxnum) IsNot Nothing Then Trx(Trxnum).Stop() : Trx(Trxnum).Dispose()
+            If Trx(Trxnum) IsNot Nothing Then Trx(Trxnum).Dispose()
             Trx(Trxnum) = New Microsoft.DirectX.DirectSound.SecondaryBuffer(Filename, DS)
-            Trx(Trxnum).Volume = (WaveVol - 100) * 100
+            Call SetWaveVolume(WaveVol)
             If PlayBool = True Then Trx(Trxnum).Play(0, Microsoft.DirectX.DirectSound.BufferPlayFlags.Looping)
         End Sub
         ''' <summary>
