@@ -188,8 +188,9 @@ Public Class BossTwo
                     Else
                         Q.Monsters.Add(New RAShot(atksource.X, atksource.Y, 3, -2, 0, 0, 400))
                     End If
-                ' Spray is repeated in the 8 and 14 branches because those ElseIf arms come before
-                ' the per-frame branch below. Without it the stream would skip those two frames.
+                ' Spray and SlowWave are repeated in the 8 and 14 branches because those ElseIf arms
+                ' come before the per-frame branch below. Without them the stream would skip those
+                ' two frames.
                 Case AtkSetTwo.Spray
                     If goingleft Then
                         ' The vertical term is -0.2 * (counter - 2): 0 at 2, -1.2 at 8, -2.4 at 14
