@@ -437,8 +437,8 @@ namespace project3
                         t = trackBarT.Value / 100f;
                         List<int> knotSequence = new List<int>();
                         // The text is split on single spaces. A trailing space leaves an empty
-                        // last word, which is dropped below. Every remaining word must parse as an
-                        // integer, or int.Parse throws.
+                        // last word, which is dropped below. A remaining word that is not an
+                        // integer is left out of knotSequence.
                         string[] words = textBoxKnot.Text.Split(' ');
                         List<string> list = new List<string>();
                         int i = words.Length;
@@ -453,18 +453,23 @@ namespace project3
                         {
                             list.Add(words[j]);
                         }
-                        // A knot sequence of the wrong length leaves knotSequence empty, and the
-                        // guard below then skips drawing.
+                        // A knot sequence of the wrong length leaves knotSequence empty, and one
+                        // with a word that is not an integer leaves it short. The guard below then
+                        // skips drawing.
                         if (i == intervalCount + 1)
                         {
+                            int knot;
                             for (int j = 0; j <= intervalCount; ++j)
                             {
-                                knotSequence.Add(int.Parse(list[j]));
+                                if (int.TryParse(list[j], out knot))
+                                {
+                                    knotSequence.Add(knot);
+                                }
                             }
                         }
                         // The curve needs more points than the degree. Otherwise there are no
                         // control points for a degree-d span.
-                        if (ptList_.Count > degree && i == intervalCount + 1)
+                        if (ptList_.Count > degree && knotSequence.Count == intervalCount + 1)
                         {
                             for (int j = 0; j < ptList_.Count; ++j)
                             {
@@ -475,12 +480,18 @@ namespace project3
                             // the trackBarT range of 300 to 400.
                             for (int i0 = degree; i0 < intervalCount - degree - 1; ++i0)
                             {
+                                // A repeated knot gives a span of zero length. It adds no curve,
+                                // and its divisor below would be zero.
+                                if (knotSequence[i0] == knotSequence[i0 + 1])
+                                {
+                                    continue;
+                                }
                                 for (float i_knot = knotSequence[i0]; i_knot <= knotSequence[i0 + 1]; i_knot += T_STEP)
                                 {
                                     // De Boor recursion: level r blends points[r-1, j-1] and
                                     // points[r-1, j] by where i_knot falls between knot j and knot
-                                    // j+degree-r+1. Equal knots at the ends of that range make the
-                                    // divisor zero.
+                                    // j+degree-r+1. With non-decreasing knots that range holds
+                                    // the span, so the divisor is not zero.
                                     for (int r = 1; r <= degree; ++r)
                                     {
                                         for (int j = i0 - degree + r; j <= i0; ++j)
@@ -514,7 +525,8 @@ namespace project3
                                 
                             }
                             
-                            if (checkBoxShowCurve.Checked)
+                            // DrawLines needs two points, which spans of zero length alone do not give.
+                            if (checkBoxShowCurve.Checked && BSpts.Count > 1)
                             {
                                 PointF[] bspline = BSpts.ToArray();
                                 color_ = Color.LightPink;
@@ -682,7 +694,10 @@ namespace project3
                     textBoxKnot.Text += word + " ";
                 }
                 string knots = "";
-                int e = int.Parse(list[i-1])+1;
+                // A last word that is not an integer counts as 0.
+                int e;
+                int.TryParse(list[i-1], out e);
+                ++e;
                 for (int j = i; j <= intervalCount; ++j)
                 {
                     knots = knots + e + " ";

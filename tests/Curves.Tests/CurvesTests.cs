@@ -204,5 +204,19 @@ namespace Curves.Tests
             Get<Button>("buttonKnot").PerformClick();
             Assert.Equal(entered, knots.Text);
         }
+
+        [Fact]
+        public void KnotTextWithAWordOrAnEmptySpanDrawsNoCurve()
+        {
+            TextBox knots = Get<TextBox>("textBoxKnot");
+            // "x" is padded from 0 and then leaves the sequence one knot short.
+            knots.Text = "0 1 x";
+            Get<Button>("buttonKnot").PerformClick();
+            Assert.Equal("0 1 x 1 2 3 4 5 6 ", knots.Text);
+            Assert.False(Has(Shot(), 375, 283.33f, Color.LightPink));
+            // Knots 3 and 4 are equal, so the one span drawn is empty.
+            knots.Text = "0 1 2 3 3 5 6 7 8";
+            Assert.False(Has(Shot(), 375, 283.33f, Color.LightPink));
+        }
     }
 }
