@@ -176,6 +176,9 @@ Public Class SalkScorpion
                             Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, sin45, -cos45, 0, 0, 240))
                             Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -cos45, -sin45, 0, 0, 240))
                             Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -sin45, cos45, 0, 0, 240))
+                            ' The first surface landed on ends the fall, so one burst is fired and
+                            ' le and re are that surface's.
+                            Exit Select
                         End If
                     End If
                 Next
@@ -199,6 +202,7 @@ Public Class SalkScorpion
                         Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, sin45, -cos45, 0, 0, 240))
                         Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -cos45, -sin45, 0, 0, 240))
                         Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -sin45, cos45, 0, 0, 240))
+                        Exit Select
                     End If
                 Next
                 For Each surface In Q.Groundwalls
@@ -219,6 +223,7 @@ Public Class SalkScorpion
                         Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, sin45, -cos45, 0, 0, 240))
                         Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -cos45, -sin45, 0, 0, 240))
                         Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -sin45, cos45, 0, 0, 240))
+                        Exit Select
                     End If
                 Next
                 For Each surface In Q.Extrawalls
@@ -239,6 +244,7 @@ Public Class SalkScorpion
                         Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, sin45, -cos45, 0, 0, 240))
                         Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -cos45, -sin45, 0, 0, 240))
                         Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -sin45, cos45, 0, 0, 240))
+                        Exit Select
                     End If
                 Next
                 For Each surface In Q.EyeBeams
@@ -259,6 +265,7 @@ Public Class SalkScorpion
                         Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, sin45, -cos45, 0, 0, 240))
                         Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -cos45, -sin45, 0, 0, 240))
                         Q.Monsters.Add(New Aquabullet(mr.X + 12, mr.Y + 19, -sin45, cos45, 0, 0, 240))
+                        Exit Select
                     End If
                 Next
             Case SalkStates.Deploying

@@ -295,11 +295,12 @@ Public Class Corkwheel : Implements IMonster
         mr.Offset(spd, 0.0F)
         For Each XR As RectangleF In Q.Walls
             If mr.IntersectsWith(XR) Then
-                ' A leftward hit only pushes the wheel out to the wall's right edge. A rightward
-                ' hit, including spd of zero, pushes it out to the left edge and reverses spd.
+                ' A leftward hit pushes the wheel out to the wall's right edge. A rightward hit,
+                ' including spd of zero, pushes it out to the left edge. Either reverses spd.
                 ' Each list is checked in turn, so a later block can push again.
                 If spd < 0 Then
                     mr.Offset(XR.Right - mr.Left, 0.0F)
+                    spd = -spd
                 ElseIf spd >= 0 Then
                     mr.Offset(XR.Left - mr.Right, 0.0F)
                     spd = -spd
@@ -310,6 +311,7 @@ Public Class Corkwheel : Implements IMonster
             If mr.IntersectsWith(XR2) Then
                 If spd < 0 Then
                     mr.Offset(XR2.Right - mr.Left, 0.0F)
+                    spd = -spd
                 ElseIf spd >= 0 Then
                     mr.Offset(XR2.Left - mr.Right, 0.0F)
                     spd = -spd
@@ -320,6 +322,7 @@ Public Class Corkwheel : Implements IMonster
             If mr.IntersectsWith(XR3) Then
                 If spd < 0 Then
                     mr.Offset(XR3.Right - mr.Left, 0.0F)
+                    spd = -spd
                 ElseIf spd >= 0 Then
                     mr.Offset(XR3.Left - mr.Right, 0.0F)
                     spd = -spd
@@ -330,6 +333,7 @@ Public Class Corkwheel : Implements IMonster
             If mr.IntersectsWith(XR4) Then
                 If spd < 0 Then
                     mr.Offset(XR4.Right - mr.Left, 0.0F)
+                    spd = -spd
                 ElseIf spd >= 0 Then
                     mr.Offset(XR4.Left - mr.Right, 0.0F)
                     spd = -spd
@@ -340,6 +344,7 @@ Public Class Corkwheel : Implements IMonster
             If mr.IntersectsWith(XR5) Then
                 If spd < 0 Then
                     mr.Offset(XR5.Right - mr.Left, 0.0F)
+                    spd = -spd
                 ElseIf spd >= 0 Then
                     mr.Offset(XR5.Left - mr.Right, 0.0F)
                     spd = -spd
@@ -350,6 +355,7 @@ Public Class Corkwheel : Implements IMonster
             If mr.IntersectsWith(XR6) Then
                 If spd < 0 Then
                     mr.Offset(XR6.Right - mr.Left, 0.0F)
+                    spd = -spd
                 ElseIf spd >= 0 Then
                     mr.Offset(XR6.Left - mr.Right, 0.0F)
                     spd = -spd
@@ -360,6 +366,7 @@ Public Class Corkwheel : Implements IMonster
             If mr.IntersectsWith(XR7) Then
                 If spd < 0 Then
                     mr.Offset(XR7.Right - mr.Left, 0.0F)
+                    spd = -spd
                 ElseIf spd >= 0 Then
                     mr.Offset(XR7.Left - mr.Right, 0.0F)
                     spd = -spd

@@ -315,4 +315,29 @@ Public Class ShootingTests
         Assert.True(Turned.Veloc.Y > 0, "turned up")
         Assert.True(Math.Cos(Homing.Ang) < -0.95, "heading " & Homing.Ang)
     End Sub
+
+    ''' <summary>
+    ''' A scorpion dropping onto two platforms that meet fires one burst of eight; a wheel rolling
+    ''' left into a wall rolls back, as one rolling right does.
+    ''' </summary>
+    <Fact>
+    Public Sub AScorpionFiresOneBurstAndAWheelRollsBackFromAWallOnItsLeft()
+        Dim Scorpion As New Project3.SalkScorpion(900, 300), Wheel As New Project3.Corkwheel(300, 480, -4, 0, 0, 0, 500)
+        Dim Burst, T0 As Integer
+        GameRun.RunSteps(InPlay(
+            Function(R)
+                R.SetPlayer("Loc", New RectangleF(900, 468, 16, 32))
+                R("Q.Platforms") = New ArrayList(New Object() {RectangleF.FromLTRB(820, 400, 910, 416), RectangleF.FromLTRB(910, 400, 1000, 416)})
+                R("Q.Walls") = New ArrayList(New Object() {RectangleF.FromLTRB(0, 500, 1000, 564), RectangleF.FromLTRB(0, 300, 40, 500)})
+                R.Monsters.Add(Scorpion) : R.Monsters.Add(Wheel)
+                T0 = CInt(R("Tick"))
+                Return True
+            End Function,
+            Function(R)
+                If Burst = 0 AndAlso Scorpion.Rect.Bottom = 400 Then Burst = R.Monsters.OfType(Of Project3.Aquabullet)().Count()
+                Return Burst > 0 AndAlso CInt(R("Tick")) > T0 + 120
+            End Function))
+        Assert.Equal(8, Burst)
+        Assert.True(Wheel.Rect.Left > 100, "wheel at " & Wheel.Rect.Left)
+    End Sub
 End Class
