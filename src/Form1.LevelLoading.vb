@@ -135,6 +135,13 @@ Partial Public Class Form1
             Q.Conveyors.Add(New DataBlock(br.ReadInt32, br.ReadInt32, br.ReadInt32, br.ReadInt32, br.ReadInt32 / 2.0F))
         Next
         'Next the Bulbs
+        ' The lights the last level's bulbs held above slot 0 go out with them. Slot 0 stays: it
+        ' follows the player (Movement) and Lighting sets it again for a torch or a first bulb.
+        If Q.Bulbs IsNot Nothing Then
+            For i As Integer = 1 To Q.Bulbs.Count - 1
+                D9.Lights(i).Enabled = False
+            Next
+        End If
         Q.Bulbs = New ArrayList(br.ReadInt32)
         For i As Integer = 1 To Q.Bulbs.Capacity
             Q.Bulbs.Add(RectangleF.FromLTRB(br.ReadInt32, br.ReadInt32, br.ReadInt32, br.ReadInt32))

@@ -68,6 +68,7 @@ Partial Public Class Form1
             ' With 0 and 0.00075, a surface 1000 units away gets 1/0.75 ≈ 1.33 and one 4000 away
             ' gets 1/3 ≈ 0.33.
             D9.Lights(0).Attenuation1 = 0.00075F
+            D9.Lights(0).Attenuation2 = 0.0F
             ' Past Range the light adds nothing, whatever the attenuation gives.
             D9.Lights(0).Range = 7000           'Below 1000 RoboSoccer looked less like Ambience (Reflection). There was a need for Reflection.
             '
@@ -95,6 +96,7 @@ Partial Public Class Form1
             'The next few light variables do not exist for Directional lights they are ignored.
             D9.Lights(0).Attenuation0 = 0       'the 0, 1, and 2 all control how light fades with distance. they are thought of as transparency.
             D9.Lights(0).Attenuation1 = 0.00075F
+            D9.Lights(0).Attenuation2 = 0.0F
             D9.Lights(0).Range = 7000           'Below 1000 RoboSoccer looked less like Ambience (Reflection). There was a need for Reflection.
             '
             '           The following three light variables are good at controlling what Spot lights illuminate described below.
@@ -121,6 +123,7 @@ Partial Public Class Form1
             'The next few light variables do not exist for Directional lights they are ignored.
             D9.Lights(0).Attenuation0 = 0       'the 0, 1, and 2 all control how light fades with distance. they are thought of as transparency.
             D9.Lights(0).Attenuation1 = 0.00075F
+            D9.Lights(0).Attenuation2 = 0.0F
             D9.Lights(0).Range = 7000           'Below 1000 RoboSoccer looked less like Ambience (Reflection). There was a need for Reflection.
             '
             '           The following three light variables are good at controlling what Spot lights illuminate described below.
@@ -176,6 +179,7 @@ Partial Public Class Form1
             'The next few light variables do not exist for Directional lights they are ignored.
             D9.Lights(0).Attenuation0 = 0       'the 0, 1, and 2 all control how light fades with distance. they are thought of as transparency.
             D9.Lights(0).Attenuation1 = 0.00075F
+            D9.Lights(0).Attenuation2 = 0.0F
             D9.Lights(0).Range = 7000           'Below 1000 RoboSoccer looked less like Ambience (Reflection). There was a need for Reflection.
             '
             '           The following three light variables are good at controlling what Spot lights illuminate described below.

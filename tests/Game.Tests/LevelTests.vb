@@ -1,4 +1,4 @@
-''' <summary>The levels: new game, exit door, upgrades, level select, retry, bosses, static geometry.</summary>
+''' <summary>The levels: new game, exit door, upgrades, level select, retry, lights, bosses, static geometry.</summary>
 Public Class LevelTests
     Private Shared Function Loc(ByVal G As GameRun) As RectangleF
         Return CType(G("Player.Loc"), RectangleF)
@@ -167,6 +167,30 @@ Public Class LevelTests
         GameRun.RunSteps(GameRun.NewGame(AddressOf WalkOutOfTheDoor, AddressOf NextPlay, GoToLevel(1, 5), AddressOf NextPlay, TakeTheBox, ShotsAfterAWhile,
                                          GoToLevel(1, 5), AddressOf NextPlay, TakeTheBox, ShotsAfterAWhile))
         Assert.Equal(New String() {"4 0", "4 0"}, Seen)
+    End Sub
+
+    <Fact>
+    Public Sub AHeadTorchLevelAfterBulbsInOneOneHasOnlyItsTorchFadingWithDistance()
+        Dim Seen As New List(Of String)
+        Dim Lights As Func(Of GameRun, String) =
+            Function(G)
+                Dim D9 As Microsoft.DirectX.Direct3D.Device = CType(G("_D9"), Microsoft.DirectX.Direct3D.Device)
+                Return D9.Lights(0).Enabled & " " & D9.Lights(0).Attenuation2 & " " & D9.Lights(1).Enabled & " " & D9.Lights(2).Enabled
+            End Function
+        GameRun.RunSteps(GameRun.NewGame(AddressOf WalkOutOfTheDoor, AddressOf NextPlay,
+                               Function(G)
+                                   ' Three bulbs light 1-1, fading with the square of distance.
+                                   G("Q.Bulbs") = New ArrayList(New Object() {New RectangleF(100, 100, 8, 8), New RectangleF(500, 100, 8, 8), New RectangleF(900, 100, 8, 8)})
+                                   G.Call("Lighting")
+                                   Seen.Add(Lights(G))
+                                   Return True
+                               End Function,
+                               GoToLevel(2, 1), AddressOf NextPlay,
+                               Function(G)
+                                   Seen.Add(Lights(G))
+                                   Return True
+                               End Function))
+        Assert.Equal(New String() {"True 5E-06 True True", "True 0 False False"}, Seen)
     End Sub
 
     <Fact>
